@@ -1,0 +1,25 @@
+Namespace OPTiDocs
+Module ModuleCheckStoragePath
+
+    Function storageExists(ByRef DirectoryPath As String) As Boolean
+        Try
+
+
+            If System.IO.Directory.Exists(DirectoryPath) Then
+                Return True
+            End If
+
+            If Not System.IO.Directory.Exists(DirectoryPath) Then
+                Return False
+               
+            End If
+        Catch ex As Exception
+            Dealwitherror(ex)
+
+           
+        End Try
+
+    End Function
+
+End Module
+End Namespace

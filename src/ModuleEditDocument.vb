@@ -1,0 +1,38 @@
+Namespace OPTiDocs
+Module ModuleEditDocument
+
+    ''' <summary>
+    ''' Opens the working copy in Checked Out Documents, never the link target, with the program
+    ''' registered for its type. The copy is found by file name only.
+    ''' </summary>
+    Sub Main()
+        Dim tpc As Mindjet.MindManager.Interop.Topic
+
+        tpc = connect.applicationObject.ActiveDocument.Selection.PrimaryTopic
+        Try
+            Dim hlk As Mindjet.MindManager.Interop.Hyperlink = tpc.Hyperlink
+
+            Dim hlkAddressPath As New System.IO.FileInfo(hlk.Address.ToString)
+
+            If System.IO.File.Exists(connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name) Then
+
+
+                System.Diagnostics.Process.Start(connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name)
+            Else
+                'Does not exist
+                Dim Frmhalt9 As New frmProcessHalted
+                Frmhalt9.GroupBox1.Text = "Process Stopped"
+                Frmhalt9.Label1.Text = "The selected document does not appear to be checked out." + vbNewLine + vbNewLine + _
+                    "Please check that the document is under OPTi-Docs™ control and is listed in the Checked Out Documents folder."
+
+                Frmhalt9.ShowDialog()
+                Exit Sub
+
+            End If
+        Catch ex As Exception
+            Dealwitherror(ex)
+        End Try
+    End Sub
+
+End Module
+End Namespace

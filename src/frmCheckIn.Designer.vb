@@ -1,0 +1,146 @@
+Namespace OPTiDocs
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmCheckIn
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.txbComments = New System.Windows.Forms.TextBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.rbApproved = New System.Windows.Forms.RadioButton()
+        Me.rbDraft = New System.Windows.Forms.RadioButton()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.GroupBox1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.txbComments)
+        Me.GroupBox1.Controls.Add(Me.Label2)
+        Me.GroupBox1.Controls.Add(Me.rbApproved)
+        Me.GroupBox1.Controls.Add(Me.rbDraft)
+        Me.GroupBox1.Controls.Add(Me.Label1)
+        Me.GroupBox1.Location = New System.Drawing.Point(12, 12)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(301, 263)
+        Me.GroupBox1.TabIndex = 0
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Select Document Status and Comment"
+        '
+        'txbComments
+        '
+        Me.txbComments.AcceptsReturn = True
+        Me.txbComments.AcceptsTab = True
+        Me.txbComments.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.txbComments.Location = New System.Drawing.Point(6, 94)
+        Me.txbComments.Multiline = True
+        Me.txbComments.Name = "txbComments"
+        Me.txbComments.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.txbComments.Size = New System.Drawing.Size(289, 163)
+        Me.txbComments.TabIndex = 1
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(6, 78)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(51, 13)
+        Me.Label2.TabIndex = 6
+        Me.Label2.Text = "Comment"
+        '
+        'rbApproved
+        '
+        Me.rbApproved.AutoSize = True
+        Me.rbApproved.Location = New System.Drawing.Point(172, 53)
+        Me.rbApproved.Name = "rbApproved"
+        Me.rbApproved.Size = New System.Drawing.Size(71, 17)
+        Me.rbApproved.TabIndex = 5
+        Me.rbApproved.Text = "Approved"
+        Me.rbApproved.UseVisualStyleBackColor = True
+        '
+        'rbDraft
+        '
+        Me.rbDraft.AutoSize = True
+        Me.rbDraft.Checked = True
+        Me.rbDraft.Location = New System.Drawing.Point(52, 53)
+        Me.rbDraft.Name = "rbDraft"
+        Me.rbDraft.Size = New System.Drawing.Size(48, 17)
+        Me.rbDraft.TabIndex = 4
+        Me.rbDraft.TabStop = True
+        Me.rbDraft.Text = "Draft"
+        Me.rbDraft.UseVisualStyleBackColor = True
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(6, 23)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(291, 13)
+        Me.Label1.TabIndex = 3
+        Me.Label1.Text = "Please select the status you wish to assign to the document."
+        '
+        'Button1
+        '
+        Me.Button1.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Button1.FlatAppearance.BorderColor = System.Drawing.Color.Silver
+        Me.Button1.FlatAppearance.MouseOverBackColor = System.Drawing.Color.AliceBlue
+        Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.Button1.Image = My.Resources.Resources.Online
+        Me.Button1.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.Button1.Location = New System.Drawing.Point(238, 281)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(75, 23)
+        Me.Button1.TabIndex = 1
+        Me.Button1.Text = "OK"
+        Me.Button1.UseVisualStyleBackColor = True
+        '
+        'frmCheckIn
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.SystemColors.ControlLightLight
+        Me.ClientSize = New System.Drawing.Size(325, 313)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmCheckIn"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "OPTi-Docs™ Confirmation "
+        Me.TopMost = True
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox1.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents rbApproved As System.Windows.Forms.RadioButton
+    Friend WithEvents rbDraft As System.Windows.Forms.RadioButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txbComments As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+End Class
+End Namespace

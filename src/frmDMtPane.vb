@@ -1,0 +1,110 @@
+Imports OPTiDocs
+
+Namespace OPTiDocs
+''' <summary>
+''' Side pane handlers: open the help guide and storage folders, and change the history folder and
+''' storage limit kept in the registry.
+''' </summary>
+Public Class frmDMtPane
+
+
+    Private Sub tsbtnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnHelp.Click
+        Try
+            System.Diagnostics.Process.Start("http://support.contoso-software.example/help-guides/opti-docs/")
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub ShowDocumentHistoryFolderToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowDocumentHistoryFolderToolStripMenuItem.Click
+        Try
+            ' An error from a missing or unreachable folder goes to ModuleError instead of leaving
+            ' the handler.
+            System.Diagnostics.Process.Start(Connect.sfPath + "\Document History\")
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub ViewCheckedOutDocumentsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewCheckedOutDocumentsToolStripMenuItem.Click
+        Try
+            System.Diagnostics.Process.Start(Connect.sfPath + "\Checked Out Documents\")
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub AboutOPTiDocsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutOPTiDocsToolStripMenuItem.Click
+        Commons.p_ModalSplash(True, False)
+    End Sub
+
+
+    Private Sub btnSelectDocumentHistoryFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectDocumentHistoryFolder.Click
+        'set the default storage location to be stored in the registry
+        Dim FB As New FolderBrowserDialog
+
+        Try
+            ' Cancelling the dialog leaves the registry, the text box and Connect.sfPath
+            ' untouched.
+            If FB.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Connect.storageRegistryValue = FB.SelectedPath.ToString
+
+                'substitute text field with selected text from selector
+                txbDocumentHistoryFolder.Text = Connect.storageRegistryValue.ToString
+
+                'save to registry
+                Connect.storageRegistryKey.SetValue("DefaultStorageLocation", txbDocumentHistoryFolder.Text.ToString)
+
+
+                'Create OPTi-Docs™ folder if not existing
+                Dim myDocPath As String = txbDocumentHistoryFolder.Text.ToString
+
+                'w/ Document History and Checked Out Documents folders beneath
+                IO.Directory.CreateDirectory(myDocPath)
+                ' These subfolder names must match the paths opened by the Show Document History
+                ' and View Checked Out menu handlers.
+                IO.Directory.CreateDirectory(myDocPath + "\Document History")
+                IO.Directory.CreateDirectory(myDocPath + "\Checked Out Documents")
+                ' sfPath changes only after all three folders exist; if creation throws, the
+                ' registry already holds the new path while sfPath keeps the old one.
+                Connect.sfPath = Connect.storageRegistryValue.ToString
+            End If
+
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub btnEditStorageLimit_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditStorageLimit.Click
+        Try
+            ' One button toggles edit mode: the first click unlocks the box and shows the Save
+            ' image, the second saves and locks it again.
+            If txbStorageLimit.Enabled = False Then
+                txbStorageLimit.Enabled = True
+                btnEditStorageLimit.BackgroundImage = My.Resources.Save
+            Else
+                If txbStorageLimit.Enabled = True Then
+                    txbStorageLimit.Enabled = False
+                    'save to registry
+                    Connect.storageRegistryKey.SetValue("StorageLimit", txbStorageLimit.Text.ToString)
+                    ' Read back from the registry so Connect.storageLimit holds exactly the stored
+                    ' string.
+                    Connect.storageLimit = Connect.storageRegistryKey.GetValue("StorageLimit").ToString
+                    btnEditStorageLimit.BackgroundImage = My.Resources.Data
+                End If
+            End If
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        Try
+            System.Diagnostics.Process.Start("http://www.contoso-software.example")
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+End Class
+End Namespace
