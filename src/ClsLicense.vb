@@ -564,7 +564,7 @@ Friend Class ClsLicense
       p_WriteErrorFlag(KRegexError)
     Else
       Try
-        Dim asSection() As String = Me._sKeyText.Split(Microsoft.VisualBasic.CChar(SectionSep))
+        Dim asSection() As String = Me._sKeyText.Split(CChar(SectionSep))
         Me._sChecksum = asSection(3)
         If (f_Hash(asSection(0) & asSection(1) & asSection(2)) <> Me._sChecksum) Then
           p_WriteErrorFlag(KChecksumError)

@@ -57,6 +57,57 @@ Partial Public Class Connect
     Public Shared csApproved As Mindjet.MindManager.Interop.ControlStripType
     Public WithEvents csApprovedCommand As Mindjet.MindManager.Interop.Command
     Public Shared flg_connected As Boolean = True
+    ''' <summary>
+    ''' Set by frmTrialSplash, a form of another version, when it activates a trial.
+    ''' </summary>
+    Public Shared flg As Boolean
+
+    'Called when the host loads the add-in
+    Public Sub OnConnection(ByVal application As Object, ByVal connectMode As Extensibility.ext_ConnectMode, ByVal addInInst As Object, ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnConnection
+        Try
+            applicationObject = application
+            addInInstance = addInInst
+
+            ' The licence comes first: a first run starts its own trial, and nothing more is
+            ' connected without a usable licence.
+            Commons.OOptions = New ClsOptions
+            Commons.p_ModalSplash(False, False)
+            If Not Commons.OOptions.License.HasUsableLicense Then
+                flg_connected = False
+                Exit Sub
+            End If
+
+            checkUserName()
+            If Not (flgUserName And flgUserEmail) Then
+                flg_connected = False
+                Exit Sub
+            End If
+            userName = applicationObject.Options.UserName
+            userEmail = applicationObject.Options.UserEmail
+
+            ' The pane's buttons write to this key, so it is created when missing.
+            If storageRegistryKey Is Nothing Then storageRegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\OPTi-Docs")
+            storageRegistryValue = storageRegistryKey.GetValue("DefaultStorageLocation", "").ToString
+            sfPath = storageRegistryValue
+            frmDMtP.txbDocumentHistoryFolder.Text = storageRegistryValue
+            storageLimit = storageRegistryKey.GetValue("StorageLimit", "").ToString
+            frmDMtP.txbStorageLimit.Text = storageLimit
+
+            DMtP = applicationObject.AddTaskPane(frmDMtP, "OPTi-Docs™")
+            csCheckedOut = applicationObject.ControlStripTypeRegistry.RegisterControlStripType("csCheckedOut")
+            csCheckedOutCommand = csCheckedOut.Command
+            csDraft = applicationObject.ControlStripTypeRegistry.RegisterControlStripType("csDraft")
+            csDraftCommand = csDraft.Command
+            csApproved = applicationObject.ControlStripTypeRegistry.RegisterControlStripType("csApproved")
+            csApprovedCommand = csApproved.Command
+            ModuleEvents.EventInit()
+            flg_connected = True
+
+            ModuleCheckForUpdates.checkUpdatesOnStart()
+        Catch ex As Exception
+            dealWithError(ex)
+        End Try
+    End Sub
 
     'Called when addins are updated
     Public Sub OnAddInsUpdate(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnAddInsUpdate
@@ -105,13 +156,13 @@ Partial Public Class Connect
     End Sub
 
     'Reports that control strip is on at load-up
-    Public Sub csCheckedOutCommand_UpdateState(ByRef Enabled As Boolean, ByRef pChecked As Boolean)
+    Public Sub csCheckedOutCommand_UpdateState(ByRef Enabled As Boolean, ByRef pChecked As Boolean) Handles csCheckedOutCommand.UpdateState
         ' Always enabled; pChecked is left as the host passed it.
         Enabled = True
     End Sub
 
     'Shows Taskpane when control strip is clicked
-    Public Sub csCheckedOutCommand_Click()
+    Public Sub csCheckedOutCommand_Click() Handles csCheckedOutCommand.Click
         ' Clicking while the pane is already visible does nothing, so the refresh runs only when
         ' the pane is shown.
         If DMtP.Visible = False Then
@@ -121,7 +172,7 @@ Partial Public Class Connect
     End Sub
 
     'Shows Taskpane when control strip is clicked
-    Public Sub csDraftCommand_Click()
+    Public Sub csDraftCommand_Click() Handles csDraftCommand.Click
         If DMtP.Visible = False Then
             DMtP.Activate()
             ModuleRefreshTaskPane.Main()
@@ -129,12 +180,12 @@ Partial Public Class Connect
     End Sub
 
     'Reports that control strip is on at load-up
-    Public Sub csDraftCommand_UpdateState(ByRef Enabled As Boolean, ByRef pChecked As Boolean)
+    Public Sub csDraftCommand_UpdateState(ByRef Enabled As Boolean, ByRef pChecked As Boolean) Handles csDraftCommand.UpdateState
         Enabled = True
     End Sub
 
     'Shows Taskpane when control strip is clicked
-    Public Sub csApprovedCommand_Click()
+    Public Sub csApprovedCommand_Click() Handles csApprovedCommand.Click
         If DMtP.Visible = False Then
             DMtP.Activate()
             ModuleRefreshTaskPane.Main()
@@ -142,7 +193,7 @@ Partial Public Class Connect
     End Sub
 
     'Reports that control strip is on at load-up
-    Public Sub csApprovedCommand_UpdateState(ByRef Enabled As Boolean, ByRef pChecked As Boolean)
+    Public Sub csApprovedCommand_UpdateState(ByRef Enabled As Boolean, ByRef pChecked As Boolean) Handles csApprovedCommand.UpdateState
         Enabled = True
     End Sub
 

@@ -196,11 +196,11 @@ Module ModuleEvents
                 End If
 
                 If root.Attributes("Status").Value.ToString = "1" Then
-                    addCS(hlktpc, "csDraft")
+                    Connect.addCS(hlktpc, "csDraft")
                 ElseIf root.Attributes("Status").Value.ToString = "2" Then
-                    addCS(hlktpc, "csApproved")
+                    Connect.addCS(hlktpc, "csApproved")
                 ElseIf root.Attributes("Status").Value.ToString = "0" Then
-                    addCS(hlktpc, "csCheckedOut")
+                    Connect.addCS(hlktpc, "csCheckedOut")
                 End If
 
                 ' Any other value keeps the default, non-exclusive.
