@@ -98,6 +98,12 @@ Public Module Harness
         Return folder
     End Function
 
+''' <summary>Clears the licence's keys, so that the next start is a first run.</summary>
+    Public Sub FreshLicence()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\OPTiDocs 2", False)
+        Registry.CurrentUser.DeleteSubKeyTree(Commons.MmSettingsKey, False)
+    End Sub
+
     Public ReadOnly Property Settings As RegistryKey
         Get
             Return Registry.CurrentUser.CreateSubKey("Software\OPTi-Docs")
@@ -109,6 +115,13 @@ Public Module Harness
     ''' the splash and update check off. Returns the host's application.
     ''' </summary>
     Public Function StartAddIn(Optional ByVal user As String = "Ann", Optional ByVal email As String = "ann@example.com") As Mindjet.MindManager.Interop.Application
+        FreshLicence()
+        Registry.CurrentUser.CreateSubKey("Software\OPTiDocs 2").SetValue("ShowSplash", 0)
+        Return Start(user, email)
+    End Function
+
+    ''' <summary>Starts the add-in with the licence's own settings as they are.</summary>
+    Public Function Start(ByVal user As String, ByVal email As String) As Mindjet.MindManager.Interop.Application
         Dim storage As String = NewFolder()
         Directory.CreateDirectory(storage & "/Document History")
         Directory.CreateDirectory(storage & "/Checked Out Documents")
@@ -116,7 +129,6 @@ Public Module Harness
         Settings.SetValue("StorageLimit", "10")
         Settings.SetValue("UpdateURL", "http://127.0.0.1:9/none")
         Settings.SetValue("ChkUpdatesOnStart", "No")
-        Registry.CurrentUser.CreateSubKey("Software\OPTiDocs 2").SetValue("ShowSplash", 0)
 
         Dim app As New Mindjet.MindManager.Interop.Application
         app.Options.UserName = user

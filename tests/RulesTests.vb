@@ -10,8 +10,7 @@ Public Class RulesTests
     ''' <summary>Clears the licence's keys, so the next ClsOptions is a first run.</summary>
     Private Shared Sub FirstRun()
         Connect.applicationObject = New Mindjet.MindManager.Interop.Application
-        Registry.CurrentUser.DeleteSubKeyTree("Software\OPTiDocs 2", False)
-        Registry.CurrentUser.DeleteSubKeyTree(Commons.MmSettingsKey, False)
+        FreshLicence()
     End Sub
 
     <Fact>
