@@ -41,6 +41,28 @@ Module ModuleAttachments
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Hyperlinks the same files that attachRevisionsAsAttachments attaches, the revisions and the
+    ''' change log, each on a new subtopic of the selected topic.
+    ''' </summary>
+    Public Sub hyperlinkRevisionsToSubtopics()
+
+        Try
+            Dim currentTopic As Mindjet.MindManager.Interop.Topic = Connect.applicationObject.ActiveDocument.Selection.PrimaryTopic
+            Dim fileInfo As IO.FileInfo = New IO.FileInfo(currentTopic.Hyperlink.Address.ToString)
+            Dim dirInfo As IO.DirectoryInfo = New IO.DirectoryInfo(Connect.sfPath & "\Document History\" & fileInfo.Name)
+
+            ' Only files whose attributes are exactly Hidden (the saved XML) are left out.
+            For Each file As IO.FileInfo In dirInfo.GetFiles()
+                If file.Attributes <> IO.FileAttributes.Hidden Then
+                    currentTopic.AddSubTopic(file.Name).CreateHyperlink(file.FullName)
+                End If
+            Next
+        Catch ex As Exception
+            dealWithError(ex)
+        End Try
+    End Sub
+
     Public Sub attachStandardLinkedDocument()
 
         Try

@@ -98,9 +98,101 @@ Public Class frmDMtPane
         End Try
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Try
             System.Diagnostics.Process.Start("http://www.contoso-software.example")
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' ModuleAddDocument links a topic without a hyperlink to Connect.topicHyperlink, so the file is
+    ''' the topic's own link or, failing that, one the user picks.
+    ''' </summary>
+    Private Sub tsbtnAddDocument_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnAddDocument.Click
+        Try
+            Dim tpc As Mindjet.MindManager.Interop.Topic = Connect.applicationObject.ActiveDocument.Selection.PrimaryTopic
+            If tpc.HasHyperlink Then
+                Connect.topicHyperlink = tpc.Hyperlink.Address.ToString
+            Else
+                Dim OFD As New OpenFileDialog
+                If OFD.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+                Connect.topicHyperlink = OFD.FileName
+            End If
+            ModuleAddDocument.Main()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub tsbtnRemoveDocument_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnRemoveDocument.Click
+        Try
+            ModuleRemoveDocument.Main()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub tsbtnCheckOut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnCheckOut.Click
+        Try
+            ModuleCheckOut.Main()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub tsbtnCheckIn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnCheckIn.Click
+        Try
+            ModuleCheckIn.Main()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub tsbtnEditDocument_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnEditDocument.Click
+        Try
+            ModuleEditDocument.Main()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub AttachRevisionsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AttachRevisionsToolStripMenuItem.Click
+        Try
+            ModuleAttachments.attachRevisionsAsAttachments()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub HyperlinkRevisionsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HyperlinkRevisionsToolStripMenuItem.Click
+        Try
+            ModuleAttachments.hyperlinkRevisionsToSubtopics()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    Private Sub AttachHyperlinkedDocumentToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AttachHyperlinkedDocumentToolStripMenuItem.Click
+        Try
+            ModuleAttachments.attachStandardLinkedDocument()
+        Catch ex As Exception
+            ModuleError.dealWithError(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' E-mails the holder of the checked-out document, at the checkedOutEmail in its catalogue.
+    ''' </summary>
+    Private Sub llEmailUser_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llEmailUser.LinkClicked
+        Try
+            Dim tpc As Mindjet.MindManager.Interop.Topic = Connect.applicationObject.ActiveDocument.Selection.PrimaryTopic
+            Dim fileName As String = New IO.FileInfo(tpc.Hyperlink.Address.ToString).Name
+            Dim xmlDoc As New Xml.XmlDocument
+            xmlDoc.XmlResolver = Nothing
+            xmlDoc.Load(Connect.sfPath & "\Document History\" & fileName & "\" & fileName & ".xml")
+            System.Diagnostics.Process.Start("mailto:" & xmlDoc.SelectSingleNode("/Document/Settings").Attributes("checkedOutEmail").Value)
         Catch ex As Exception
             ModuleError.dealWithError(ex)
         End Try
