@@ -8,9 +8,9 @@ export MONO_IOMAP=all
 case "${1:-}" in
   test)
     runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-    # A fresh HOME gives the tests an empty registry; the opener stands in for xdg-open.
+    # A fresh HOME gives the tests an empty registry.
     log=$(mktemp)
-    HOME=$(mktemp -d) PATH="$PWD/tests/opener:$PATH" xvfb-run -a mono "$runner" \
+    HOME=$(mktemp -d) xvfb-run -a mono --debug "$runner" \
       tests/bin/Debug/net48/OPTiDocs.Tests.dll -parallel none -noshadow | tee "$log"
     status=${PIPESTATUS[0]}
     sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\).*/\1 \2 \3/p' "$log" |

@@ -70,8 +70,6 @@ Module ModuleAttachments
             Dim doc As Mindjet.MindManager.Interop.Document = app.ActiveDocument
 
             Dim currentTopic As Mindjet.MindManager.Interop.Topic = doc.Selection.PrimaryTopic
-            Dim theFile As String = currentTopic.Hyperlink.Address.ToString
-            Dim fileInfo As IO.FileInfo = New IO.FileInfo(theFile)
 
             If currentTopic.HasHyperlink Then
 

@@ -224,6 +224,8 @@ Module ModuleEvents
                     connect.frmDMtP.btnEditStorageLimit.Enabled = True
 
                     If doc.Selection.PrimaryTopic.ContainsControlStripType("csCheckedOut") Then
+                        connect.frmDMtP.tsbtnCheckOut.Enabled = False
+                        connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
 
                         If CheckOutExclusive = True Then
 

@@ -121,6 +121,8 @@ Public Class frmDMtPane
                 Connect.topicHyperlink = OFD.FileName
             End If
             ModuleAddDocument.Main()
+            ' A topic that is now controlled is offered the actions of a controlled document.
+            If tpc.ContainsControlStripType("csDraft") Or tpc.ContainsControlStripType("csApproved") Then ModuleHistoryConnection.ConnectedWithCS()
         Catch ex As Exception
             ModuleError.dealWithError(ex)
         End Try
@@ -128,7 +130,10 @@ Public Class frmDMtPane
 
     Private Sub tsbtnRemoveDocument_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbtnRemoveDocument.Click
         Try
+            Dim tpc As Mindjet.MindManager.Interop.Topic = Connect.applicationObject.ActiveDocument.Selection.PrimaryTopic
             ModuleRemoveDocument.Main()
+            ' A topic that is no longer controlled is offered Add again.
+            If Not (tpc.ContainsControlStripType("csDraft") Or tpc.ContainsControlStripType("csApproved")) Then ModuleHistoryConnection.ConnectedWithoutCS()
         Catch ex As Exception
             ModuleError.dealWithError(ex)
         End Try

@@ -138,6 +138,12 @@ Public Module Harness
         Dim custom As Array = Nothing
         Dim addIn As New Connect
         addIn.OnConnection(app, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
+        ' The host shows the pane while the add-in keeps it visible.
+        For Each pane As TaskPane In app.TaskPanes
+            Dim content As Form = DirectCast(pane.Content, Form)
+            AddHandler pane.VisibleChanged, Sub() content.Visible = pane.Visible
+            pane.Visible = True
+        Next
         current = addIn
         Return app
     End Function
