@@ -3,7 +3,8 @@
 # the add-in (ARGS: see README).
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build OPTiDocs.slnx -nologo -v q -clp:ErrorsOnly
+# The restore goes to the package registry directly, not through a proxy set for the add-in.
+env -u http_proxy -u HTTP_PROXY -u https_proxy -u HTTPS_PROXY dotnet build OPTiDocs.slnx -nologo -v q -clp:ErrorsOnly
 export MONO_IOMAP=all
 case "${1:-}" in
   test)

@@ -37,23 +37,23 @@ Partial Class frmUpdater
         Me.GroupBox1.Controls.Add(Me.CheckBox1)
         Me.GroupBox1.Location = New System.Drawing.Point(12, 12)
         Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(301, 86)
+        Me.GroupBox1.Size = New System.Drawing.Size(301, 106)
         Me.GroupBox1.TabIndex = 0
         Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "GroupBox1"
+        Me.GroupBox1.Text = "OPTi-Docs™ Updates"
         '
         'Label1
         '
         Me.Label1.AutoEllipsis = True
         Me.Label1.Location = New System.Drawing.Point(6, 23)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(291, 37)
+        Me.Label1.Size = New System.Drawing.Size(291, 52)
         Me.Label1.TabIndex = 1
         '
         'CheckBox1
         '
         Me.CheckBox1.AutoSize = True
-        Me.CheckBox1.Location = New System.Drawing.Point(9, 63)
+        Me.CheckBox1.Location = New System.Drawing.Point(9, 80)
         Me.CheckBox1.Name = "CheckBox1"
         Me.CheckBox1.TabIndex = 2
         Me.CheckBox1.Text = "Check for updates on start"
@@ -65,7 +65,7 @@ Partial Class frmUpdater
         Me.Button1.FlatAppearance.BorderColor = System.Drawing.Color.Silver
         Me.Button1.FlatAppearance.MouseOverBackColor = System.Drawing.Color.AliceBlue
         Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.Button1.Location = New System.Drawing.Point(238, 104)
+        Me.Button1.Location = New System.Drawing.Point(238, 124)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(75, 23)
         Me.Button1.Text = "OK"
@@ -76,9 +76,9 @@ Partial Class frmUpdater
         Me.Button2.FlatAppearance.BorderColor = System.Drawing.Color.Silver
         Me.Button2.FlatAppearance.MouseOverBackColor = System.Drawing.Color.AliceBlue
         Me.Button2.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.Button2.Location = New System.Drawing.Point(12, 104)
+        Me.Button2.Location = New System.Drawing.Point(12, 124)
         Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(75, 23)
+        Me.Button2.Size = New System.Drawing.Size(100, 23)
         Me.Button2.Text = "Visit Website"
         Me.Button2.UseVisualStyleBackColor = True
         '
@@ -87,7 +87,7 @@ Partial Class frmUpdater
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.ControlLightLight
-        Me.ClientSize = New System.Drawing.Size(325, 135)
+        Me.ClientSize = New System.Drawing.Size(325, 155)
         Me.ControlBox = False
         Me.Controls.Add(Me.Button1)
         Me.Controls.Add(Me.Button2)

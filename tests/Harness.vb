@@ -114,21 +114,22 @@ Public Module Harness
     ''' Starts the add-in as the host stand-in does, on a new map, with a new storage folder and
     ''' the splash and update check off. Returns the host's application.
     ''' </summary>
-    Public Function StartAddIn(Optional ByVal user As String = "Ann", Optional ByVal email As String = "ann@example.com") As Mindjet.MindManager.Interop.Application
+    Public Function StartAddIn(Optional ByVal user As String = "Ann", Optional ByVal email As String = "ann@example.com",
+                               Optional ByVal checkOnStart As String = "No", Optional ByVal updateUrl As String = "http://127.0.0.1:9/none") As Mindjet.MindManager.Interop.Application
         FreshLicence()
         Registry.CurrentUser.CreateSubKey("Software\OPTiDocs 2").SetValue("ShowSplash", 0)
-        Return Start(user, email)
+        Return Start(user, email, checkOnStart, updateUrl)
     End Function
 
     ''' <summary>Starts the add-in with the licence's own settings as they are.</summary>
-    Public Function Start(ByVal user As String, ByVal email As String) As Mindjet.MindManager.Interop.Application
+    Public Function Start(ByVal user As String, ByVal email As String, Optional ByVal checkOnStart As String = "No", Optional ByVal updateUrl As String = "http://127.0.0.1:9/none") As Mindjet.MindManager.Interop.Application
         Dim storage As String = NewFolder()
         Directory.CreateDirectory(storage & "/Document History")
         Directory.CreateDirectory(storage & "/Checked Out Documents")
         Settings.SetValue("DefaultStorageLocation", storage)
         Settings.SetValue("StorageLimit", "10")
-        Settings.SetValue("UpdateURL", "http://127.0.0.1:9/none")
-        Settings.SetValue("ChkUpdatesOnStart", "No")
+        Settings.SetValue("UpdateURL", updateUrl)
+        Settings.SetValue("ChkUpdatesOnStart", checkOnStart)
 
         Dim app As New Mindjet.MindManager.Interop.Application
         app.Options.UserName = user
