@@ -28,10 +28,6 @@ Public Class ActionTests
         Return t
     End Function
 
-    Private Shared Sub Click(ByVal button As ToolStripItem)
-        button.PerformClick()
-    End Sub
-
     Private Shared Function Status(ByVal approved As Boolean) As Func(Of Form, DialogResult)
         Return Function(f)
                    DirectCast(f, frmDocumentStatus).rbApproved.Checked = approved
@@ -55,7 +51,7 @@ Public Class ActionTests
         Dim t As Topic = LinkedTopic(app, file)
         Assert.True(Pane.tsbtnAddDocument.Enabled)
         Answer(Status(approved))
-        Click(Pane.tsbtnAddDocument)
+        Pane.tsbtnAddDocument.PerformClick()
         Return t
     End Function
 
@@ -82,10 +78,10 @@ Public Class ActionTests
         Dim file As String = NewFile(name)
         Dim t As Topic = AddDocument(app, file)
         Answer(Choose(False))
-        Click(Pane.tsbtnCheckOut)
+        Pane.tsbtnCheckOut.PerformClick()
         IO.File.WriteAllText(WorkingCopy(name), "second")
         Answer(Choose(False))
-        Click(Pane.tsbtnCheckIn)
+        Pane.tsbtnCheckIn.PerformClick()
         Return t
     End Function
 
@@ -120,7 +116,7 @@ Public Class ActionTests
 
                  ' Another topic linked to the same file takes its status; nothing is added.
                  Dim again = LinkedTopic(app, file)
-                 Click(Pane.tsbtnAddDocument)
+                 Pane.tsbtnAddDocument.PerformClick()
                  Assert.True(Said("Document Already Controlled"))
                  Assert.Equal({"csApproved"}, again.ControlStripTypes)
 
@@ -128,7 +124,7 @@ Public Class ActionTests
                  Dim busy As String = NewFile("busy.txt")
                  Dim t = LinkedTopic(app, busy)
                  Using held As New FileStream(busy, FileMode.Open, FileAccess.Read, FileShare.None)
-                     Click(Pane.tsbtnAddDocument)
+                     Pane.tsbtnAddDocument.PerformClick()
                  End Using
                  Assert.True(Said("Target File Open"))
                  Assert.False(t.HasHyperlink)
@@ -145,7 +141,7 @@ Public Class ActionTests
                  Dim t = AddDocument(app, file)
                  Assert.True(Pane.tsbtnCheckOut.Enabled)
                  Answer(Choose(True, "mine"))
-                 Click(Pane.tsbtnCheckOut)
+                 Pane.tsbtnCheckOut.PerformClick()
                  Assert.Equal({"csCheckedOut"}, t.ControlStripTypes)
                  Assert.Equal("first", IO.File.ReadAllText(WorkingCopy("report.txt")))
                  Assert.True(IO.File.Exists(Path.Combine(History("report.txt"), "Rev-0-report.txt")))
@@ -168,7 +164,7 @@ Public Class ActionTests
                  ' Anyone may check in one that is not exclusive.
                  Dim other = AddDocument(app, NewFile("notes.txt"))
                  Answer(Choose(False))
-                 Click(Pane.tsbtnCheckOut)
+                 Pane.tsbtnCheckOut.PerformClick()
                  Assert.Equal("Bob", Setting("notes.txt", "checkedOutBy"))
                  app.Options.UserName = "Ann"
                  app.ActiveDocument.SelectTopic(other)
@@ -186,7 +182,7 @@ Public Class ActionTests
                  Dim t = AddDocument(app, file)
                  Using held As New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.None)
                      Answer(Choose(False))
-                     Click(Pane.tsbtnCheckOut)
+                     Pane.tsbtnCheckOut.PerformClick()
                  End Using
                  Assert.True(Said("This file is currently open"))
                  Assert.Equal({"csDraft"}, t.ControlStripTypes)
@@ -195,7 +191,7 @@ Public Class ActionTests
                  Dim stray = LinkedTopic(app, NewFile("stray.txt"))
                  stray.AddControlStripType("csDraft")
                  Answer(Choose(False))
-                 Click(Pane.tsbtnCheckOut)
+                 Pane.tsbtnCheckOut.PerformClick()
                  Assert.True(Said("There is a problem with the location of this document"))
                  Assert.False(IO.File.Exists(WorkingCopy("stray.txt")))
                  StopAddIn()
@@ -209,11 +205,11 @@ Public Class ActionTests
                  Dim file As String = NewFile("draft.txt")
                  Dim t = AddDocument(app, file)
                  Answer(Choose(False))
-                 Click(Pane.tsbtnCheckOut)
+                 Pane.tsbtnCheckOut.PerformClick()
                  IO.File.WriteAllText(WorkingCopy("draft.txt"), "second")
                  Assert.True(Pane.tsbtnCheckIn.Enabled)
                  Answer(Choose(True, "reviewed"))
-                 Click(Pane.tsbtnCheckIn)
+                 Pane.tsbtnCheckIn.PerformClick()
                  Assert.False(Said("does not appear to have changed"))
                  Assert.Equal("1", Setting("draft.txt", "CurrentRevision"))
                  Assert.Equal("2", Setting("draft.txt", "Status"))
@@ -237,22 +233,22 @@ Public Class ActionTests
                  Dim file As String = NewFile("same.txt")
                  Dim t = AddDocument(app, file)
                  Answer(Choose(False))
-                 Click(Pane.tsbtnCheckOut)
+                 Pane.tsbtnCheckOut.PerformClick()
 
                  Answer(Choose(False), Reply(DialogResult.No))
-                 Click(Pane.tsbtnCheckIn)
+                 Pane.tsbtnCheckIn.PerformClick()
                  Assert.True(Said("does not appear to have changed"))
                  Assert.Equal({"csCheckedOut"}, t.ControlStripTypes)
                  Assert.True(IO.File.Exists(WorkingCopy("same.txt")))
 
                  Answer(Choose(False), Reply(DialogResult.Yes))
-                 Click(Pane.tsbtnCheckIn)
+                 Pane.tsbtnCheckIn.PerformClick()
                  Assert.Equal({"csDraft"}, t.ControlStripTypes)
                  Assert.Equal("1", Setting("same.txt", "CurrentRevision"))
                  Assert.Equal("first", IO.File.ReadAllText(file))
 
                  Answer(Choose(False))
-                 Click(Pane.tsbtnCheckIn)
+                 Pane.tsbtnCheckIn.PerformClick()
                  Assert.True(Said("does not appear to be checked out"))
                  Assert.Equal("1", Setting("same.txt", "CurrentRevision"))
                  StopAddIn()
@@ -269,12 +265,12 @@ Public Class ActionTests
                  Dim chmod = Process.Start("chmod", "+x '" & file & "'")
                  chmod.WaitForExit()
                  AddDocument(app, file)
-                 Click(Pane.tsbtnEditDocument)
+                 Pane.tsbtnEditDocument.PerformClick()
                  Assert.True(Said("does not appear to be checked out"))
 
                  Answer(Choose(False))
-                 Click(Pane.tsbtnCheckOut)
-                 Click(Pane.tsbtnEditDocument)
+                 Pane.tsbtnCheckOut.PerformClick()
+                 Pane.tsbtnEditDocument.PerformClick()
                  Dim waited As Integer = 0
                  While Not IO.File.Exists(mark) AndAlso waited < 50
                      Threading.Thread.Sleep(100)
@@ -291,12 +287,12 @@ Public Class ActionTests
                  Dim app = StartAddIn()
                  Dim t = AddDocument(app, NewFile("keep.txt"))
                  Answer(Reply(DialogResult.Cancel))
-                 Click(Pane.tsbtnRemoveDocument)
+                 Pane.tsbtnRemoveDocument.PerformClick()
                  Assert.Equal({"csDraft"}, t.ControlStripTypes)
                  Assert.Equal("1", Setting("keep.txt", "Status"))
 
                  Dim log As String = Setting("keep.txt", "Log")
-                 Click(Pane.tsbtnRemoveDocument)
+                 Pane.tsbtnRemoveDocument.PerformClick()
                  Assert.Empty(t.ControlStripTypes)
                  Assert.False(IO.File.Exists(Path.Combine(History("keep.txt"), "keep.txt.xml")))
                  Assert.Equal(log, IO.File.ReadAllText(Path.Combine(History("keep.txt"), "keep.txt-cLog.txt")))
@@ -307,12 +303,12 @@ Public Class ActionTests
                             DirectCast(f, frmRemoveDocument).rbRemove.Checked = True
                             Return DialogResult.OK
                         End Function)
-                 Click(Pane.tsbtnRemoveDocument)
+                 Pane.tsbtnRemoveDocument.PerformClick()
                  Assert.Empty(gone.ControlStripTypes)
                  Assert.False(Directory.Exists(History("gone.txt")))
 
                  Dim stray = LinkedTopic(app, NewFile("stray.txt"))
-                 Click(Pane.tsbtnRemoveDocument)
+                 Pane.tsbtnRemoveDocument.PerformClick()
                  Assert.True(Said("Revision Folder Missing"))
                  StopAddIn()
              End Sub)
@@ -324,11 +320,11 @@ Public Class ActionTests
                  Dim app = StartAddIn()
                  Dim t = RevisedDocument(app, "rev.txt")
                  Assert.True(Pane.AttachRevisionsToolStripMenuItem.Enabled)
-                 Click(Pane.AttachRevisionsToolStripMenuItem)
+                 Pane.AttachRevisionsToolStripMenuItem.PerformClick()
                  Assert.Contains(Path.Combine(History("rev.txt"), "Rev-0-rev.txt"), t.Attachments)
                  Assert.Contains(Path.Combine(History("rev.txt"), "rev.txt-cLog.txt"), t.Attachments)
                  Dim count As Integer = t.Attachments.Count
-                 Click(Pane.AttachRevisionsToolStripMenuItem)
+                 Pane.AttachRevisionsToolStripMenuItem.PerformClick()
                  Assert.True(Said("already added the revisions"))
                  Assert.Equal(count, t.Attachments.Count)
                  StopAddIn()
@@ -341,7 +337,7 @@ Public Class ActionTests
                  Dim app = StartAddIn()
                  Dim t = RevisedDocument(app, "link.txt")
                  Assert.True(Pane.HyperlinkRevisionsToolStripMenuItem.Enabled)
-                 Click(Pane.HyperlinkRevisionsToolStripMenuItem)
+                 Pane.HyperlinkRevisionsToolStripMenuItem.PerformClick()
                  Dim links = t.SubTopics.ToDictionary(Function(s) s.Text, Function(s) s.Hyperlink.Address)
                  Assert.Equal(Path.Combine(History("link.txt"), "Rev-0-link.txt"), links("Rev-0-link.txt"))
                  Assert.Equal(Path.Combine(History("link.txt"), "link.txt-cLog.txt"), links("link.txt-cLog.txt"))
@@ -355,15 +351,15 @@ Public Class ActionTests
                  Dim app = StartAddIn()
                  Dim file As String = NewFile("linked.txt")
                  Dim t = LinkedTopic(app, file)
-                 Click(Pane.AttachHyperlinkedDocumentToolStripMenuItem)
+                 Pane.AttachHyperlinkedDocumentToolStripMenuItem.PerformClick()
                  Assert.Equal({file}, t.Attachments)
 
                  LinkedTopic(app, Path.Combine(NewFolder(), "missing.txt"))
-                 Click(Pane.AttachHyperlinkedDocumentToolStripMenuItem)
+                 Pane.AttachHyperlinkedDocumentToolStripMenuItem.PerformClick()
                  Assert.True(Said("Problem with Hyperlink"))
 
                  LinkedTopic(app, Nothing)
-                 Click(Pane.AttachHyperlinkedDocumentToolStripMenuItem)
+                 Pane.AttachHyperlinkedDocumentToolStripMenuItem.PerformClick()
                  Assert.True(Said("No Hyperlink Detected"))
                  StopAddIn()
              End Sub)
@@ -382,7 +378,7 @@ Public Class ActionTests
                  Dim approved = AddDocument(app, NewFile("a.txt"), approved:=True)
                  Dim out = AddDocument(app, NewFile("o.txt"))
                  Answer(Choose(False))
-                 Click(Pane.tsbtnCheckOut)
+                 Pane.tsbtnCheckOut.PerformClick()
 
                  For Each c In {New With {.Topic = draft, .Status = "Draft", .Out = False},
                                 New With {.Topic = approved, .Status = "Approved", .Out = False},
