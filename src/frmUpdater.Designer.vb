@@ -53,6 +53,8 @@ Partial Class frmUpdater
         'CheckBox1
         '
         Me.CheckBox1.AutoSize = True
+        Me.CheckBox1.Checked = True
+        Me.CheckBox1.CheckState = System.Windows.Forms.CheckState.Checked
         Me.CheckBox1.Location = New System.Drawing.Point(9, 80)
         Me.CheckBox1.Name = "CheckBox1"
         Me.CheckBox1.TabIndex = 2

@@ -24,11 +24,12 @@ Public Class UpdateTests
         End Try
     End Sub
 
-    Private Shared Function Updater(ByVal check As Boolean, Optional ByVal seen As List(Of frmUpdater) = Nothing) As Func(Of Form, DialogResult)
+    ''' <summary>Answers frmUpdater with OK, first setting its box to check unless check is Nothing.</summary>
+    Private Shared Function Updater(ByVal check As Boolean?, Optional ByVal seen As List(Of frmUpdater) = Nothing) As Func(Of Form, DialogResult)
         Return Function(f)
                    Dim form = DirectCast(f, frmUpdater)
                    If seen IsNot Nothing Then seen.Add(form)
-                   form.CheckBox1.Checked = check
+                   If check.HasValue Then form.CheckBox1.Checked = check.Value
                    Return DialogResult.OK
                End Function
     End Function
@@ -37,11 +38,12 @@ Public Class UpdateTests
     Public Sub StartAsksOnlyWhenAnUpdateIsOut()
         WithSite(Sub()
                      Dim seen As New List(Of frmUpdater)
-                     Answer(Updater(False, seen))
+                     Answer(Updater(Nothing, seen))
                      StartAddIn(checkOnStart:="Yes", updateUrl:="http://www.docvendor.example/opti-docs/old")
                      Assert.True(Said("There is an update available"))
                      Assert.True(seen(0).Button2.Visible)
-                     Assert.Equal("No", Settings.GetValue("ChkUpdatesOnStart"))
+                     Assert.True(seen(0).CheckBox1.Checked)
+                     Assert.Equal("Yes", Settings.GetValue("ChkUpdatesOnStart"))
                      StopAddIn()
 
                      Shown.Clear()
