@@ -9,29 +9,30 @@ Module ModuleCompareFiles
         If filePathOne = filePathTwo Then
             Return True
         Else
-            Dim fsOne, fsTwo As System.IO.FileStream
             Dim ByteOne, ByteTwo As Integer
-            fsOne = New System.IO.FileStream(filePathOne, System.IO.FileMode.Open)
-            fsTwo = New System.IO.FileStream(filePathTwo, System.IO.FileMode.Open)
-            If fsOne.Length <> fsTwo.Length Then
-                fsOne.Close()
-                fsTwo.Close()
-                Return False
-            Else
-                Dim isEqual As Boolean = True
-                Do
-                    ByteOne = fsOne.ReadByte()
-                    ByteTwo = fsTwo.ReadByte()
-                    If ByteOne <> ByteTwo Then
-                        isEqual = False
-                        Exit Do
-                    End If
-                Loop While ByteOne <> -1
-                fsOne.Close()
-                fsTwo.Close()
-                Return isEqual
-            End If
-            
+            ' Opened for reading only, and closed by Using even when an open or a read throws.
+            Using fsOne As New System.IO.FileStream(filePathOne, System.IO.FileMode.Open, System.IO.FileAccess.Read), _
+                  fsTwo As New System.IO.FileStream(filePathTwo, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                If fsOne.Length <> fsTwo.Length Then
+                    fsOne.Close()
+                    fsTwo.Close()
+                    Return False
+                Else
+                    Dim isEqual As Boolean = True
+                    Do
+                        ByteOne = fsOne.ReadByte()
+                        ByteTwo = fsTwo.ReadByte()
+                        If ByteOne <> ByteTwo Then
+                            isEqual = False
+                            Exit Do
+                        End If
+                    Loop While ByteOne <> -1
+                    fsOne.Close()
+                    fsTwo.Close()
+                    Return isEqual
+                End If
+            End Using
+
         End If
     End Function
 

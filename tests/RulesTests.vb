@@ -91,6 +91,12 @@ Public Class RulesTests
                  Assert.False(ModuleCompareFiles.CompareFiles(one, two))
                  File.WriteAllText(two, "abcd")
                  Assert.False(ModuleCompareFiles.CompareFiles(one, two))
+                 ' A file that another program reads is compared too.
+                 Using reader As New FileStream(one, FileMode.Open, FileAccess.Read, FileShare.Read)
+                     Assert.False(ModuleCompareFiles.CompareFiles(one, two))
+                 End Using
+                 ' A missing second file throws, and leaves the first one closed.
+                 Assert.Throws(Of FileNotFoundException)(Function() ModuleCompareFiles.CompareFiles(one, Path.Combine(folder, "missing.txt")))
 
                  Assert.False(ModuleFileUseCheck.isFileOpen(one))
                  Using held As New FileStream(one, FileMode.Open, FileAccess.Read, FileShare.None)
