@@ -97,7 +97,7 @@ Friend Module Commons
     End Sub
 
     Friend Sub p_TimedSplash(ByVal bShow As Boolean)
-        If OFrmSplash IsNot Nothing And OOptions.ShowSplash Then
+        If OFrmSplash Is Nothing And OOptions.ShowSplash Then
             OFrmSplash = New FrmSplash
         End If
     End Sub

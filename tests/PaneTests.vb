@@ -100,6 +100,15 @@ Public Class PaneTests
                  Assert.Contains("Trial licence", status(0))
                  Assert.Equal(1, Registry.CurrentUser.OpenSubKey("Software\OPTiDocs 2").GetValue("ShowSplash"))
 
+                 ' The timed splash is made when none is up, and only then.
+                 Commons.p_TimedSplash(True)
+                 Dim timed As FrmSplash = Commons.OFrmSplash
+                 Assert.NotNull(timed)
+                 Commons.p_TimedSplash(True)
+                 Assert.Same(timed, Commons.OFrmSplash)
+                 timed.Dispose()
+                 Commons.OFrmSplash = Nothing
+
                  ' A key that does not check out is stored, and shown as not valid.
                  Answer(Function(f)
                             Dim splash = DirectCast(f, FrmSplash)
