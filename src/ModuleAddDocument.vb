@@ -18,6 +18,7 @@ Module ModuleAddDocument
 
             ' A link the topic already has is kept. Connect.topicHyperlink is used only when the
             ' topic has none.
+            Dim hadHyperlink As Boolean = t.HasHyperlink
             If t.HasHyperlink = False Then t.CreateHyperlink(addAddy)
 
             Dim link As Mindjet.MindManager.Interop.Hyperlink
@@ -36,18 +37,33 @@ Module ModuleAddDocument
                 accessFile.Label1.Text = "The file you are trying to add is currently in use." & vbNewLine & vbNewLine & _
                                             "Please close the file and try again."
                 accessFile.ShowDialog()
-                ' This removes whatever hyperlink the topic has now, including one it had before
-                ' this call.
-                t.Hyperlink.Delete()
+                accessFile.Dispose()
+                ' Only a hyperlink made by this call is removed; one the topic had before is kept.
+                If Not hadHyperlink Then t.Hyperlink.Delete()
                 Exit Sub
             Else
-                ' Control is keyed on the bare file name. Two files with the same name in
-                ' different folders map to one history folder.
+                ' Control is keyed on the bare file name. A catalogue that names another path
+                ' belongs to a different file of the same name, which is refused.
                 If Directory.Exists(Connect.sfPath & "\Document History\" & fileInfo.Name.ToString) = True Then
+                    Dim storedXml As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
+                    Dim stored As New Xml.XmlDocument
+                    stored.XmlResolver = Nothing
+                    If File.Exists(storedXml) Then stored.Load(storedXml)
+                    If File.Exists(storedXml) AndAlso Not String.Equals(stored.SelectSingleNode("/Document/Settings").Attributes("Path").Value, fileInfo.FullName, StringComparison.OrdinalIgnoreCase) Then
+                        Dim nameTaken As New frmProcessHalted
+                        nameTaken.GroupBox1.Text = "Document Name Already Controlled"
+                        nameTaken.Label1.Text = "Another file with this name is already under OPTi-Docs™ control." & vbNewLine & vbNewLine & _
+                                                "Please rename the file and try again."
+                        nameTaken.ShowDialog()
+                        nameTaken.Dispose()
+                        If Not hadHyperlink Then t.Hyperlink.Delete()
+                        Exit Sub
+                    End If
                     Dim docControl As New frmProcessHalted
                     docControl.GroupBox1.Text = "Document Already Controlled"
                     docControl.Label1.Text = "The file you are trying to add is already under OPTi-Docs™ control. The Topic will be updated."
                     docControl.ShowDialog()
+                    docControl.Dispose()
 
                     ' Re-applies the stored status to the topic and returns. No new XML is
                     ' written, and the file's attributes are left as they are.
@@ -69,6 +85,7 @@ Module ModuleAddDocument
                 ElseIf newDoc.rbApproved.Checked = True Then
                     newStatus = "Approved"
                 End If
+                newDoc.Dispose()
             Else
                 newDoc.Dispose()
                 newStatus = "Draft"
@@ -119,10 +136,11 @@ Module ModuleAddDocument
             settings.Attributes("Log").Value = DateTime.Now & vbNewLine & newStatus & " document added by " & Connect.userName.ToString
 
             ' Always sleeps at least 500 ms, then polls every 500 ms while the file exists and is
-            ' reported open. `And` evaluates both tests every time.
+            ' reported open, for FileWaitSeconds at most. `And` evaluates both tests every time.
+            Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
             Do
                 Threading.Thread.Sleep(500)
-            Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath))
+            Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath)) And Now < giveUp
 
             xmlDoc.Save(xmlPath)
 
@@ -152,6 +170,7 @@ Module ModuleAddDocument
                         Else
                             doc.Save()
                         End If
+                        saveWarning.Dispose()
                     End If
                 End With
                 doc.Save()
@@ -183,7 +202,9 @@ Module ModuleAddDocument
 
         Try
             Dim addAddy As String = Connect.topicHyperlink.ToString
-            t.CreateHyperlink(addAddy.ToString)
+            ' The link that Main kept and checked stays; Connect.topicHyperlink is used only when
+            ' the topic has none.
+            If t.HasHyperlink = False Then t.CreateHyperlink(addAddy.ToString)
 
             Dim link As Mindjet.MindManager.Interop.Hyperlink
             link = t.Hyperlink
@@ -214,10 +235,13 @@ Module ModuleAddDocument
                 Connect.addCS(t, "csApproved")
             End If
 
+            Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
             Do
                 Threading.Thread.Sleep(500)
-            Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath))
+            Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath)) And Now < giveUp
 
+            ' Reloaded, so that what another program wrote while this waited is kept.
+            If File.Exists(xmlPath) Then xmlDoc.Load(xmlPath)
             xmlDoc.Save(xmlPath)
 
             File.SetAttributes(xmlPath, FileAttributes.Hidden)
@@ -236,6 +260,7 @@ Module ModuleAddDocument
                         Else
                             doc.Save()
                         End If
+                        saveWarning.Dispose()
                     End If
                 End With
                 doc.Save()

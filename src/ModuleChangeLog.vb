@@ -33,10 +33,13 @@ Module ModuleChangeLog
 
             Dim changeLog As String = settings.Attributes("Log").Value.ToString
 
+            Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
             Do
                 Threading.Thread.Sleep(500)
-            Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath))
+            Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath)) And Now < giveUp
 
+            ' Reloaded, so that what another program wrote while this waited is kept.
+            If File.Exists(xmlPath) Then xmlDoc.Load(xmlPath)
             xmlDoc.Save(xmlPath)
 
             ' Re-hides the XML, since the attribute was reset to Normal above.

@@ -36,6 +36,7 @@ Module ModuleCheckIn
                 End If
 
             End If
+            stat.Dispose()
         Else
 
             comments = ""
@@ -70,11 +71,6 @@ Module ModuleCheckIn
 
                     ' Declining exits before anything changes, so the csCheckedOut strip is kept.
                     If noChangeConfirm.ShowDialog = Windows.Forms.DialogResult.Yes Then
-
-                        If t.ContainsControlStripType("csCheckedOut") = True Then
-                            t.RemoveControlStripType("csCheckedOut")
-
-                        End If
 
                         Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml"
 
@@ -121,9 +117,10 @@ Module ModuleCheckIn
                         settings.Attributes("checkedOutBy").Value = ""
                         settings.Attributes("checkedOutEmail").Value = ""
 
+                        Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
                         Do
                             Threading.Thread.Sleep(500)
-                        Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath))
+                        Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath)) And Now < giveUp
 
                         ' The XML is saved before the file copy. If the copy fails, the revision
                         ' and log are already updated.
@@ -140,6 +137,13 @@ Module ModuleCheckIn
                         File.SetAttributes(fileInfo.FullName, FileAttributes.ReadOnly)
 
                         '---------------------------------------------------------------------
+
+                        ' The checked-out strip goes only now, after the catalogue and the file
+                        ' are checked in, so a failure above leaves the topic shown as checked out.
+                        If t.ContainsControlStripType("csCheckedOut") = True Then
+                            t.RemoveControlStripType("csCheckedOut")
+
+                        End If
 
                         If newStatus = "Draft" Then
                             Connect.addCS(t, "csDraft")
@@ -169,11 +173,6 @@ Module ModuleCheckIn
 
                 Else
                     ' Changed document: the same steps as above without the confirmation.
-                    If t.ContainsControlStripType("csCheckedOut") = True Then
-                        t.RemoveControlStripType("csCheckedOut")
-
-                    End If
-
                     Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml"
 
                     File.SetAttributes(xmlPath, FileAttributes.Normal)
@@ -214,9 +213,10 @@ Module ModuleCheckIn
                     settings.Attributes("checkedOutBy").Value = ""
                     settings.Attributes("checkedOutEmail").Value = ""
 
+                    Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
                     Do
                         Threading.Thread.Sleep(500)
-                    Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath))
+                    Loop While (File.Exists(xmlPath) And isFileOpen(xmlPath)) And Now < giveUp
 
                     xmlDoc.Save(xmlPath)
 
@@ -230,6 +230,11 @@ Module ModuleCheckIn
                     File.SetAttributes(fileInfo.FullName, FileAttributes.ReadOnly)
 
                     '-----------------------------------------------------------------------------
+
+                    If t.ContainsControlStripType("csCheckedOut") = True Then
+                        t.RemoveControlStripType("csCheckedOut")
+
+                    End If
 
                     If newStatus = "Draft" Then
                         Connect.addCS(t, "csDraft")
@@ -259,6 +264,7 @@ Module ModuleCheckIn
                                             "Please check that the document is located in the Checked Out Documents folder."
 
                 processHalted.ShowDialog()
+                processHalted.Dispose()
                 Exit Sub
             End If
 

@@ -42,6 +42,7 @@ Module ModuleCheckOut
                     sComment = frmChkIn.txbComments.Text.ToString
                 End If
             End If
+            frmChkIn.Dispose()
         Else
             sComment = ""
             frmChkIn.Dispose()
@@ -73,6 +74,9 @@ Module ModuleCheckOut
                 ' same name share one folder and one catalogue.
                 If System.IO.Directory.Exists(connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString) Then
 
+                    ' The copy to Checked Out Documents below does not overwrite, so a working copy
+                    ' already there stops the check-out here, before the strip or catalogue change.
+                    If System.IO.File.Exists(connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name) Then Throw New System.IO.IOException("A working copy of " + hlkAddressPath.Name + " is already in Checked Out Documents.")
 
                     ' A topic keeps one status strip, and the checked-out strip replaces draft or
                     ' approved.
@@ -128,10 +132,11 @@ Module ModuleCheckOut
                     root.Attributes("checkedOutBy").Value = app.Options.UserName.ToString()
                     root.Attributes("checkedOutEmail").Value = app.Options.UserEmail.ToString()
                     ' Poll every half second until no process holds the catalogue open, or until
-                    ' it has gone.
+                    ' it has gone, for FileWaitSeconds at most.
                     Dim threadwait As Boolean
                     threadwait = True
-                    While threadwait
+                    Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
+                    While threadwait And Now < giveUp
                         System.Threading.Thread.Sleep(500)
                         If Not System.IO.File.Exists(xmlPath) Then
                             threadwait = False
@@ -190,6 +195,7 @@ Module ModuleCheckOut
                     frmHalt.Label1.Text = "There is a problem with the location of this document in the Document History Folder." + vbNewLine + vbNewLine + _
                         "Please check that the document is under OPTi-Docs™ control and is listed in the Document History Folder."
                     frmHalt.ShowDialog()
+                    frmHalt.Dispose()
                     Exit Sub
                 End If
 

@@ -269,11 +269,13 @@ Module ModuleEvents
                 End If
 
 
-                ' Wait in 50 ms steps until no process holds the catalogue, then write it back and
-                ' hide it again.
+                ' Wait in 50 ms steps until no process holds the catalogue, for FileWaitSeconds at
+                ' most, then reload it, so that what another program wrote meanwhile is kept, write
+                ' it back and hide it again.
                 Dim threadwait As Boolean
                 threadwait = True
-                While threadwait
+                Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
+                While threadwait And Now < giveUp
                     System.Threading.Thread.Sleep(50)
                     If Not System.IO.File.Exists(xmlPath) Then
                         threadwait = False
@@ -283,6 +285,7 @@ Module ModuleEvents
                         threadwait = True
                     End If
                 End While
+                If System.IO.File.Exists(xmlPath) Then xmlDoc.Load(xmlPath)
                 xmlDoc.Save(xmlPath)
                 System.IO.File.SetAttributes(xmlPath, IO.FileAttributes.Hidden)
             Else

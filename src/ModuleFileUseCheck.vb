@@ -2,6 +2,12 @@ Namespace OPTiDocs
 Module ModuleFileUseCheck
 
     ''' <summary>
+    ''' How long a step waits for another program to release a file. After that the step goes on,
+    ''' and what then fails is reported as an error.
+    ''' </summary>
+    Friend Const FileWaitSeconds As Integer = 5
+
+    ''' <summary>
     ''' A file counts as open when it cannot be opened unshared. Any IOException, including a
     ''' missing file, also returns True.
     ''' </summary>

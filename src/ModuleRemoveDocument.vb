@@ -45,6 +45,7 @@ Module ModuleRemoveDocument
                         ' is the default.
                         _keepFiles = False
                     End If
+                    _frmPTD.Dispose()
                 Else
                     ' Cancelling exits before any icon, file or field is changed.
                     _frmPTD.Dispose()
@@ -55,6 +56,7 @@ Module ModuleRemoveDocument
                 frmPH.GroupBox1.Text = "Revision Folder Missing"
                 frmPH.Label1.Text = "The revision history folder for this document does not appear to exist." & vbCrLf & vbCrLf & "Please check the folder and try again,"
                 frmPH.ShowDialog()
+                frmPH.Dispose()
                 Exit Sub
             End If
 
@@ -85,11 +87,12 @@ Module ModuleRemoveDocument
                     'read document log from previous xml file
                     Dim prevLog As String = xmlDoc.SelectSingleNode("/Document/Settings").Attributes("Log").Value.ToString
 
-                    'wait loop to be sure file is available
+                    'wait loop to be sure file is available, for FileWaitSeconds at most
+                    Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
                     Do
                         'wait just a tad to be sure file is available
                         System.Threading.Thread.Sleep(500)
-                    Loop While System.IO.File.Exists(sDocPath) = True And isFileOpen(sDocPath) = True
+                    Loop While System.IO.File.Exists(sDocPath) = True And isFileOpen(sDocPath) = True And Now < giveUp
 
                     'remove original xml file
                     System.IO.File.Delete(sDocPath)
@@ -137,11 +140,12 @@ Module ModuleRemoveDocument
                 'remove readonly flag from xml file
                 System.IO.File.SetAttributes(sDocPath, System.IO.FileAttributes.Normal)
 
-                'wait loop to be sure file is available
+                'wait loop to be sure file is available, for FileWaitSeconds at most
+                Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
                 Do
                     'wait just a tad to be sure file is available
                     System.Threading.Thread.Sleep(500)
-                Loop While System.IO.File.Exists(sDocPath) = True And isFileOpen(sDocPath) = True
+                Loop While System.IO.File.Exists(sDocPath) = True And isFileOpen(sDocPath) = True And Now < giveUp
 
                 'remove original xml file
                 System.IO.File.Delete(sDocPath)

@@ -120,15 +120,28 @@ Public Class ActionTests
                  Assert.True(Said("Document Already Controlled"))
                  Assert.Equal({"csApproved"}, again.ControlStripTypes)
 
-                 ' A file in use is refused, and the topic loses its link.
+                 ' A file in use is refused, and the topic keeps its link.
                  Dim busy As String = NewFile("busy.txt")
                  Dim t = LinkedTopic(app, busy)
                  Using held As New FileStream(busy, FileMode.Open, FileAccess.Read, FileShare.None)
                      Pane.tsbtnAddDocument.PerformClick()
                  End Using
                  Assert.True(Said("Target File Open"))
-                 Assert.False(t.HasHyperlink)
+                 Assert.Equal(busy, t.Hyperlink.Address)
                  Assert.False(Directory.Exists(History("busy.txt")))
+
+                 ' A file of the same name in another folder is another document, and is refused.
+                 Dim twin = LinkedTopic(app, NewFile("spec.txt"))
+                 Pane.tsbtnAddDocument.PerformClick()
+                 Assert.True(Said("Document Name Already Controlled"))
+                 Assert.Empty(twin.ControlStripTypes)
+                 Assert.Equal(file, Setting("spec.txt", "Path"))
+
+                 ' Entered with the link of an earlier add, the topic keeps its own link and status.
+                 Dim own = LinkedTopic(app, file)
+                 ModuleAddDocument.Main()
+                 Assert.Equal(file, own.Hyperlink.Address)
+                 Assert.Equal({"csApproved"}, own.ControlStripTypes)
                  StopAddIn()
              End Sub)
     End Sub
@@ -361,6 +374,44 @@ Public Class ActionTests
                  LinkedTopic(app, Nothing)
                  Pane.AttachHyperlinkedDocumentToolStripMenuItem.PerformClick()
                  Assert.True(Said("No Hyperlink Detected"))
+                 StopAddIn()
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SelectionWaitsForAHeldCatalogue()
+        OnUi(Sub()
+                 Dim app = StartAddIn()
+                 Dim t = AddDocument(app, NewFile("held.txt"))
+                 Dim xml As String = Path.Combine(History("held.txt"), "held.txt.xml")
+                 app.ActiveDocument.SelectTopic(app.ActiveDocument.CentralTopic)
+
+                 ' Another program holds the catalogue, writes a change to it, then lets it go.
+                 Dim changed As String = IO.File.ReadAllText(xml).Replace("added by Ann", "added by Bob")
+                 Dim reader As New FileStream(xml, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                 Dim other = Threading.Tasks.Task.Run(Sub()
+                                                          Threading.Thread.Sleep(1000)
+                                                          For tries As Integer = 1 To 20
+                                                              Try
+                                                                  IO.File.WriteAllText(xml, changed)
+                                                                  Exit For
+                                                              Catch ex As IOException
+                                                              End Try
+                                                          Next
+                                                          reader.Dispose()
+                                                      End Sub)
+                 app.ActiveDocument.SelectTopic(t)
+                 other.Wait()
+                 Assert.Contains("added by Bob", Setting("held.txt", "Log"))
+
+                 ' One that keeps it open is waited for no longer than FileWaitSeconds.
+                 app.ActiveDocument.SelectTopic(app.ActiveDocument.CentralTopic)
+                 Dim holder As New FileStream(xml, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                 Threading.Tasks.Task.Delay(3000 * ModuleFileUseCheck.FileWaitSeconds).ContinueWith(Sub(x) holder.Dispose())
+                 Dim watch = Stopwatch.StartNew()
+                 app.ActiveDocument.SelectTopic(t)
+                 Assert.InRange(watch.Elapsed.TotalSeconds, 0, 2 * ModuleFileUseCheck.FileWaitSeconds)
+                 holder.Dispose()
                  StopAddIn()
              End Sub)
     End Sub
