@@ -359,6 +359,7 @@ Partial Friend Module Commons
         End With
         ' Give it time to run
         Threading.Thread.Sleep(250)
+        oProcess.Dispose()
         oProcess = Nothing
     End Sub
 
@@ -384,6 +385,7 @@ Partial Friend Module Commons
         End With
         ' Give it time to run
         Threading.Thread.Sleep(250)
+        oProcess.Dispose()
     End Sub
 
 #End Region

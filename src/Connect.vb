@@ -251,6 +251,7 @@ Partial Public Class Connect
 
                 'Show notification form
                 frmProcessHalted1.ShowDialog()
+                frmProcessHalted1.Dispose()
             End If
 
         Catch ex As Exception

@@ -39,6 +39,8 @@ Public Class FrmSplash
       p_SetToolTip(tipContinue, btnContinue, f_Format(My.Resources.T_BtnContinueTip, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
     End If
     btnContinue.Select()
+    ' Set here, not in p_Resize, so a key entered later keeps the user's changed choice.
+    chkShowSplash.Checked = OOptions.ShowSplash
     p_Resize()
   End Sub
 
@@ -57,7 +59,6 @@ Public Class FrmSplash
       ' assignment keeps Enter off until the user edits the key.
       btnEnter.Enabled = False
     End If
-    chkShowSplash.Checked = OOptions.ShowSplash
     ' With ForceSplash set the box is locked, and p_SaveAndClose never writes it back.
     chkShowSplash.Enabled = Not Commons.OOptions.ForceSplash
     btnPurchase.Visible = bLicenseVisible

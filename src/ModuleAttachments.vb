@@ -91,6 +91,7 @@ Module ModuleAttachments
                                             "Please check the hyperlink and try again."
 
                     problemHL.ShowDialog()
+                    problemHL.Dispose()
                     Exit Sub
                 End If
             Else
@@ -99,6 +100,7 @@ Module ModuleAttachments
                 noHL.Label1.Text = "The selected topic does not appear to have a hyperlinked document." & vbNewLine & vbNewLine & _
                                     "Please check the topic/hyperlink and try again."
                 noHL.ShowDialog()
+                noHL.Dispose()
             End If
         Catch ex As Exception
             dealWithError(ex)

@@ -46,6 +46,7 @@ Module ModuleCheckForUpdates
                     Exit Sub
                 End If
 
+                updateForm.Dispose()
                 Exit Sub
             Else
 

@@ -31,7 +31,7 @@ namespace OPTiDocs
             str = num.ToString();
             num = Assembly.GetExecutingAssembly().GetName().Version.Revision;
             str4 = num.ToString();
-            this.Label1.Text = (str2 + "." + str3 + "." + str4);
+            this.Label1.Text = (str2 + "." + str3 + "." + str + "." + str4);
         }
 
         [DebuggerNonUserCode()]

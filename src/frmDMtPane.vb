@@ -49,15 +49,8 @@ Public Class frmDMtPane
             If FB.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Connect.storageRegistryValue = FB.SelectedPath.ToString
 
-                'substitute text field with selected text from selector
-                txbDocumentHistoryFolder.Text = Connect.storageRegistryValue.ToString
-
-                'save to registry
-                Connect.storageRegistryKey.SetValue("DefaultStorageLocation", txbDocumentHistoryFolder.Text.ToString)
-
-
                 'Create OPTi-Docs™ folder if not existing
-                Dim myDocPath As String = txbDocumentHistoryFolder.Text.ToString
+                Dim myDocPath As String = Connect.storageRegistryValue.ToString
 
                 'w/ Document History and Checked Out Documents folders beneath
                 IO.Directory.CreateDirectory(myDocPath)
@@ -65,8 +58,15 @@ Public Class frmDMtPane
                 ' and View Checked Out menu handlers.
                 IO.Directory.CreateDirectory(myDocPath + "\Document History")
                 IO.Directory.CreateDirectory(myDocPath + "\Checked Out Documents")
-                ' sfPath changes only after all three folders exist; if creation throws, the
-                ' registry already holds the new path while sfPath keeps the old one.
+
+                ' The text box, the registry and sfPath change only after all three folders exist;
+                ' if creation throws, all three keep the old path.
+                'substitute text field with selected text from selector
+                txbDocumentHistoryFolder.Text = Connect.storageRegistryValue.ToString
+
+                'save to registry
+                Connect.storageRegistryKey.SetValue("DefaultStorageLocation", txbDocumentHistoryFolder.Text.ToString)
+
                 Connect.sfPath = Connect.storageRegistryValue.ToString
             End If
 
