@@ -46,18 +46,20 @@ Module ModuleAddDocument
                 ' belongs to a different file of the same name, which is refused.
                 If Directory.Exists(Connect.sfPath & "\Document History\" & fileInfo.Name.ToString) = True Then
                     Dim storedXml As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
-                    Dim stored As New Xml.XmlDocument
-                    stored.XmlResolver = Nothing
-                    If File.Exists(storedXml) Then stored.Load(storedXml)
-                    If File.Exists(storedXml) AndAlso Not String.Equals(stored.SelectSingleNode("/Document/Settings").Attributes("Path").Value, fileInfo.FullName, StringComparison.OrdinalIgnoreCase) Then
-                        Dim nameTaken As New frmProcessHalted
-                        nameTaken.GroupBox1.Text = "Document Name Already Controlled"
-                        nameTaken.Label1.Text = "Another file with this name is already under OPTi-Docs™ control." & vbNewLine & vbNewLine & _
-                                                "Please rename the file and try again."
-                        nameTaken.ShowDialog()
-                        nameTaken.Dispose()
-                        If Not hadHyperlink Then t.Hyperlink.Delete()
-                        Exit Sub
+                    If File.Exists(storedXml) Then
+                        Dim stored As New Xml.XmlDocument
+                        stored.XmlResolver = Nothing
+                        stored.Load(storedXml)
+                        If Not String.Equals(stored.SelectSingleNode("/Document/Settings").Attributes("Path").Value, fileInfo.FullName, StringComparison.OrdinalIgnoreCase) Then
+                            Dim nameTaken As New frmProcessHalted
+                            nameTaken.GroupBox1.Text = "Document Name Already Controlled"
+                            nameTaken.Label1.Text = "Another file with this name is already under OPTi-Docs™ control." & vbNewLine & vbNewLine & _
+                                                    "Please rename the file and try again."
+                            nameTaken.ShowDialog()
+                            nameTaken.Dispose()
+                            If Not hadHyperlink Then t.Hyperlink.Delete()
+                            Exit Sub
+                        End If
                     End If
                     Dim docControl As New frmProcessHalted
                     docControl.GroupBox1.Text = "Document Already Controlled"
