@@ -1,8 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports Extensibility
 Imports OPTiDocs.ModuleError
-Imports OPTiDocs.ModuleShared
-Imports OPTiDocs.ModuleToolBar
 Imports System.Windows.Forms
 Imports Mindjet.MindManager.Interop
 
