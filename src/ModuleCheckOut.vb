@@ -12,7 +12,7 @@ Module ModuleCheckOut
         Dim tpc As Mindjet.MindManager.Interop.Topic
         Dim sComment As String = ""
 
-        app = connect.applicationObject
+        app = Connect.applicationObject
         doc = app.ActiveDocument
         tpc = doc.Selection.PrimaryTopic
 
@@ -72,11 +72,11 @@ Module ModuleCheckOut
 
                 ' The history folder is keyed by file name alone, so two linked files with the
                 ' same name share one folder and one catalogue.
-                If System.IO.Directory.Exists(connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString) Then
+                If System.IO.Directory.Exists(Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString) Then
 
                     ' The copy to Checked Out Documents below does not overwrite, so a working copy
                     ' already there stops the check-out here, before the strip or catalogue change.
-                    If System.IO.File.Exists(connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name) Then Throw New System.IO.IOException("A working copy of " + hlkAddressPath.Name + " is already in Checked Out Documents.")
+                    If System.IO.File.Exists(Connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name) Then Throw New System.IO.IOException("A working copy of " + hlkAddressPath.Name + " is already in Checked Out Documents.")
 
                     ' A topic keeps one status strip, and the checked-out strip replaces draft or
                     ' approved.
@@ -86,11 +86,11 @@ Module ModuleCheckOut
                         tpc.RemoveControlStripType("csApproved")
                     End If
 
-                    connect.addCS(tpc, "csCheckedOut")
+                    Connect.addCS(tpc, "csCheckedOut")
 
 
                     Dim xmlPath As String
-                    xmlPath = connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\" + hlkAddressPath.Name + ".xml"
+                    xmlPath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\" + hlkAddressPath.Name + ".xml"
                     ' The catalogue is kept hidden. The attribute is cleared so it can be written,
                     ' and it is hidden again after saving.
                     System.IO.File.SetAttributes(xmlPath, IO.FileAttributes.Normal)
@@ -153,14 +153,14 @@ Module ModuleCheckOut
                     Dim sVersionPath As String
                     sVersionPath = hlkAddressPath.FullName.ToString
                     Dim storagefilePath As String
-                    storagefilePath = connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\Rev-" + Revision + "-" + hlkAddressPath.Name.ToString
+                    storagefilePath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\Rev-" + Revision + "-" + hlkAddressPath.Name.ToString
 
                     ' The current file is kept as Rev-<revision>-<name>; revision 3 of report.docx
                     ' becomes Rev-3-report.docx. The next copy does not overwrite, so it throws if
                     ' that name is already checked out.
                     Microsoft.VisualBasic.FileCopy(sVersionPath, storagefilePath)
                     'move file to checked out documents
-                    System.IO.File.Copy(sVersionPath, connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name)
+                    System.IO.File.Copy(sVersionPath, Connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name)
 
 
 
@@ -170,21 +170,21 @@ Module ModuleCheckOut
 
                     System.IO.File.Delete(hlkAddressPath.FullName)
 
-                    connect.frmDMtP.llEmailUser.Visible = True
+                    Connect.frmDMtP.llEmailUser.Visible = True
 
-                    connect.frmDMtP.llEmailUser.Text = connect.userName.ToString
+                    Connect.frmDMtP.llEmailUser.Text = Connect.userName.ToString
 
                     ' Only a map that is not external is saved, which keeps the new status strip.
                     If Not app.ActiveDocument.ExternalDocument.IsExternal Then
                         doc.Save()
                     End If
                     ModuleRefreshTaskPane.Main()
-                    connect.frmDMtP.tsbtnCheckIn.Enabled = True
-                    connect.frmDMtP.tsbtnCheckOut.Enabled = False
+                    Connect.frmDMtP.tsbtnCheckIn.Enabled = True
+                    Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-                    connect.frmDMtP.tsbtnEditDocument.Enabled = True
-                    connect.frmDMtP.tsbtnAddDocument.Enabled = False
-                    connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+                    Connect.frmDMtP.tsbtnEditDocument.Enabled = True
+                    Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+                    Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
 
 
                 Else
@@ -205,7 +205,7 @@ Module ModuleCheckOut
                 ModuleRefreshTaskPane.Main()
 
             Catch ex As Exception
-                Dealwitherror(ex)
+                dealWithError(ex)
             End Try
 
         

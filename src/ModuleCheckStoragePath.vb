@@ -14,7 +14,7 @@ Module ModuleCheckStoragePath
                
             End If
         Catch ex As Exception
-            Dealwitherror(ex)
+            dealWithError(ex)
 
            
         End Try

@@ -25,7 +25,7 @@ Module ModuleDirectory
             Return FileSize
 
         Catch ex As Exception
-            Dealwitherror(ex)
+            dealWithError(ex)
             ' -1 marks failure, as distinct from an empty folder's 0.
             Return -1
 

@@ -8,16 +8,16 @@ Module ModuleEditDocument
     Sub Main()
         Dim tpc As Mindjet.MindManager.Interop.Topic
 
-        tpc = connect.applicationObject.ActiveDocument.Selection.PrimaryTopic
+        tpc = Connect.applicationObject.ActiveDocument.Selection.PrimaryTopic
         Try
             Dim hlk As Mindjet.MindManager.Interop.Hyperlink = tpc.Hyperlink
 
             Dim hlkAddressPath As New System.IO.FileInfo(hlk.Address.ToString)
 
-            If System.IO.File.Exists(connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name) Then
+            If System.IO.File.Exists(Connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name) Then
 
 
-                System.Diagnostics.Process.Start(connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name)
+                System.Diagnostics.Process.Start(Connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name)
             Else
                 'Does not exist
                 Dim Frmhalt9 As New frmProcessHalted
@@ -30,7 +30,7 @@ Module ModuleEditDocument
 
             End If
         Catch ex As Exception
-            Dealwitherror(ex)
+            dealWithError(ex)
         End Try
     End Sub
 

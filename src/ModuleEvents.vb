@@ -14,7 +14,7 @@ Module ModuleEvents
             EventFlag = 2048
 
             ' EventDeInit must release this registration.
-            m_EventSelectionChanged = connect.applicationObject.Events.AddDocumentEvent(EventFlag, False, True, Nothing)
+            m_EventSelectionChanged = Connect.applicationObject.Events.AddDocumentEvent(EventFlag, False, True, Nothing)
 
         Catch ex As Exception
         End Try
@@ -49,7 +49,7 @@ Module ModuleEvents
 
             End If
         Catch ex As Exception
-            Dealwitherror(ex)
+            dealWithError(ex)
         End Try
 
         doc = Nothing
@@ -101,7 +101,7 @@ Module ModuleEvents
     Private Sub selectionIsNotTopic()
 
 
-        connect.frmDMtP.GroupBox1.Visible = False
+        Connect.frmDMtP.GroupBox1.Visible = False
 
     End Sub
 
@@ -111,17 +111,17 @@ Module ModuleEvents
     ''' </summary>
     Private Sub selectionContainsControlStrip()
 
-        connect.frmDMtP.GroupBox1.Visible = True
+        Connect.frmDMtP.GroupBox1.Visible = True
 
         Dim app As Mindjet.MindManager.Interop.Application
         Dim doc As Mindjet.MindManager.Interop.Document
 
 
-        app = connect.applicationObject
+        app = Connect.applicationObject
         doc = app.ActiveDocument
 
         ' Without the storage folder, every action is disabled.
-        If storageExists(connect.sfPath) Then
+        If storageExists(Connect.sfPath) Then
 
 
             Dim hlk As Mindjet.MindManager.Interop.Hyperlink = doc.Selection.PrimaryTopic.Hyperlink
@@ -134,33 +134,33 @@ Module ModuleEvents
             ' The link target is missing while the document is checked out, because check-out
             ' deletes it. Disconnect and the X icons show that case.
             If (System.IO.File.Exists(hlkAddress)) Then
-                connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Connect
+                Connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Connect
                 If doc.Selection.PrimaryTopic.ContainsControlStripType("csCheckedOut") Then
 
-                    connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconRedx64
+                    Connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconRedx64
                 ElseIf doc.Selection.PrimaryTopic.ContainsControlStripType("csDraft") Then
 
-                    connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconAmberx64
+                    Connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconAmberx64
 
                 ElseIf doc.Selection.PrimaryTopic.ContainsControlStripType("csApproved") Then
-                    connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconGreenx64
+                    Connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconGreenx64
 
         
                 End If
             ElseIf (System.IO.File.Exists(hlkAddress) = False) Then
 
-                connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Disconnect
+                Connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Disconnect
 
                 If doc.Selection.PrimaryTopic.ContainsControlStripType("csCheckedOut") Then
 
-                    connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconRedX
+                    Connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconRedX
                 ElseIf doc.Selection.PrimaryTopic.ContainsControlStripType("csDraft") Then
 
-                    connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconAmberX
+                    Connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconAmberX
 
                 ElseIf doc.Selection.PrimaryTopic.ContainsControlStripType("csApproved") Then
 
-                    connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconGreenX
+                    Connect.frmDMtP.PictureBox1.Image = My.Resources.Resources.OPTiDCSIconGreenX
 
 
                 End If
@@ -172,7 +172,7 @@ Module ModuleEvents
             Dim CheckOutExclusive As Boolean = False
             Dim checkedOutBY As String
             Dim xmlPath As String
-            xmlPath = connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\" + hlkAddressPath.Name + ".xml"
+            xmlPath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\" + hlkAddressPath.Name + ".xml"
             ' A topic with a strip but no catalogue gets every action disabled.
             If System.IO.File.Exists(xmlPath) Then
                 System.IO.File.SetAttributes(xmlPath, IO.FileAttributes.Normal)
@@ -215,32 +215,32 @@ Module ModuleEvents
 
                 ' Actions are enabled only when RevisionPath matches the folder shown in the pane.
                 ' A document recorded under another folder gets everything disabled.
-                If xmlDoc.SelectSingleNode("/Document/Settings").Attributes("RevisionPath").Value.ToString = connect.frmDMtP.txbDocumentHistoryFolder.Text.ToString Then
-                    connect.frmDMtP.tsbtnAddDocument.Enabled = False
-                    connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = True
-                    connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = True
-                    connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
-                    connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
-                    connect.frmDMtP.btnEditStorageLimit.Enabled = True
+                If xmlDoc.SelectSingleNode("/Document/Settings").Attributes("RevisionPath").Value.ToString = Connect.frmDMtP.txbDocumentHistoryFolder.Text.ToString Then
+                    Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+                    Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = True
+                    Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = True
+                    Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
+                    Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
+                    Connect.frmDMtP.btnEditStorageLimit.Enabled = True
 
                     If doc.Selection.PrimaryTopic.ContainsControlStripType("csCheckedOut") Then
-                        connect.frmDMtP.tsbtnCheckOut.Enabled = False
-                        connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+                        Connect.frmDMtP.tsbtnCheckOut.Enabled = False
+                        Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
 
                         If CheckOutExclusive = True Then
 
                             ' An exclusive check-out can be checked in or edited only by the
                             ' application user named in checkedOutBy.
                             If app.Options.UserName.ToString = checkedOutBY Then
-                                connect.frmDMtP.tsbtnCheckIn.Enabled = True
-                                connect.frmDMtP.tsbtnEditDocument.Enabled = True
+                                Connect.frmDMtP.tsbtnCheckIn.Enabled = True
+                                Connect.frmDMtP.tsbtnEditDocument.Enabled = True
                             Else
-                                connect.frmDMtP.tsbtnCheckIn.Enabled = False
-                                connect.frmDMtP.tsbtnEditDocument.Enabled = False
+                                Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+                                Connect.frmDMtP.tsbtnEditDocument.Enabled = False
                             End If
                         ElseIf CheckOutExclusive = False Then
-                            connect.frmDMtP.tsbtnCheckIn.Enabled = True
-                            connect.frmDMtP.tsbtnEditDocument.Enabled = True
+                            Connect.frmDMtP.tsbtnCheckIn.Enabled = True
+                            Connect.frmDMtP.tsbtnEditDocument.Enabled = True
 
                         End If
 
@@ -248,24 +248,24 @@ Module ModuleEvents
                     Else
 
                         ' A document that is not checked out can be checked out or removed.
-                        connect.frmDMtP.tsbtnCheckIn.Enabled = False
-                        connect.frmDMtP.tsbtnCheckOut.Enabled = True
+                        Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+                        Connect.frmDMtP.tsbtnCheckOut.Enabled = True
 
-                        connect.frmDMtP.tsbtnEditDocument.Enabled = False
-                        connect.frmDMtP.tsbtnRemoveDocument.Enabled = True
+                        Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+                        Connect.frmDMtP.tsbtnRemoveDocument.Enabled = True
                     End If
                 Else
-                    connect.frmDMtP.tsbtnAddDocument.Enabled = False
-                    connect.frmDMtP.tsbtnCheckIn.Enabled = False
-                    connect.frmDMtP.tsbtnCheckOut.Enabled = False
+                    Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+                    Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+                    Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-                    connect.frmDMtP.tsbtnEditDocument.Enabled = False
-                    connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
-                    connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
-                    connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
-                    connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
-                    connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
-                    connect.frmDMtP.btnEditStorageLimit.Enabled = False
+                    Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+                    Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+                    Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
+                    Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
+                    Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
+                    Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
+                    Connect.frmDMtP.btnEditStorageLimit.Enabled = False
                 End If
 
 
@@ -290,33 +290,33 @@ Module ModuleEvents
                 System.IO.File.SetAttributes(xmlPath, IO.FileAttributes.Hidden)
             Else
 
-                connect.frmDMtP.tsbtnAddDocument.Enabled = False
-                connect.frmDMtP.tsbtnCheckIn.Enabled = False
-                connect.frmDMtP.tsbtnCheckOut.Enabled = False
+                Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+                Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+                Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-                connect.frmDMtP.tsbtnEditDocument.Enabled = False
-                connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
-                connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
-                connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
-                connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
-                connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
-                connect.frmDMtP.btnEditStorageLimit.Enabled = False
+                Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+                Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+                Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
+                Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
+                Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
+                Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
+                Connect.frmDMtP.btnEditStorageLimit.Enabled = False
 
             End If
 
         Else
 
-            connect.frmDMtP.tsbtnAddDocument.Enabled = False
-            connect.frmDMtP.tsbtnCheckIn.Enabled = False
-            connect.frmDMtP.tsbtnCheckOut.Enabled = False
+            Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+            Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+            Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-            connect.frmDMtP.tsbtnEditDocument.Enabled = False
-            connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
-            connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
-            connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.btnEditStorageLimit.Enabled = False
+            Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+            Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+            Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.btnEditStorageLimit.Enabled = False
         End If
 
         ModuleRefreshTaskPane.Main()
@@ -330,37 +330,37 @@ Module ModuleEvents
     Private Sub SelectionDoesNotContainControlStrip()
 
 
-        connect.frmDMtP.GroupBox1.Visible = False
+        Connect.frmDMtP.GroupBox1.Visible = False
 
-        If storageExists(connect.sfPath) Then
-            connect.frmDMtP.tsbtnAddDocument.Enabled = True
+        If storageExists(Connect.sfPath) Then
+            Connect.frmDMtP.tsbtnAddDocument.Enabled = True
 
-            connect.frmDMtP.tsbtnCheckIn.Enabled = False
-            connect.frmDMtP.tsbtnCheckOut.Enabled = False
+            Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+            Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-            connect.frmDMtP.tsbtnEditDocument.Enabled = False
-            connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
-            connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
-            connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
-            connect.frmDMtP.btnEditStorageLimit.Enabled = True
+            Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+            Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+            Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
+            Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
+            Connect.frmDMtP.btnEditStorageLimit.Enabled = True
 
         
             ModuleRefreshTaskPane.Main()
         Else
-            connect.frmDMtP.tsbtnAddDocument.Enabled = False
-            connect.frmDMtP.tsbtnCheckIn.Enabled = False
-            connect.frmDMtP.tsbtnCheckOut.Enabled = False
+            Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+            Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+            Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-            connect.frmDMtP.tsbtnEditDocument.Enabled = False
-            connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
-            connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
-            connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
-            connect.frmDMtP.btnEditStorageLimit.Enabled = False
-            connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Disconnect
+            Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+            Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+            Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
+            Connect.frmDMtP.btnEditStorageLimit.Enabled = False
+            Connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Disconnect
 
 
             ModuleRefreshTaskPane.Main()

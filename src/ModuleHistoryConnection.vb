@@ -12,31 +12,31 @@ Module ModuleHistoryConnection
         Dim doc As Mindjet.MindManager.Interop.Document
 
 
-        app = connect.applicationObject
+        app = Connect.applicationObject
         doc = app.ActiveDocument
 
         ' Adding is never offered for a topic that is already controlled.
-        connect.frmDMtP.tsbtnAddDocument.Enabled = False
-        connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = True
-        connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = True
-        connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
-        connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
-        connect.frmDMtP.btnEditStorageLimit.Enabled = True
+        Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+        Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = True
+        Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = True
+        Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
+        Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
+        Connect.frmDMtP.btnEditStorageLimit.Enabled = True
 
         If doc.Selection.PrimaryTopic.ContainsControlStripType("csCheckedOut") Then
 
-            connect.frmDMtP.tsbtnCheckIn.Enabled = True
-            connect.frmDMtP.tsbtnCheckOut.Enabled = False
+            Connect.frmDMtP.tsbtnCheckIn.Enabled = True
+            Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-            connect.frmDMtP.tsbtnEditDocument.Enabled = True
-            connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+            Connect.frmDMtP.tsbtnEditDocument.Enabled = True
+            Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
         Else
 
-            connect.frmDMtP.tsbtnCheckIn.Enabled = False
-            connect.frmDMtP.tsbtnCheckOut.Enabled = True
+            Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+            Connect.frmDMtP.tsbtnCheckOut.Enabled = True
 
-            connect.frmDMtP.tsbtnEditDocument.Enabled = False
-            connect.frmDMtP.tsbtnRemoveDocument.Enabled = True
+            Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+            Connect.frmDMtP.tsbtnRemoveDocument.Enabled = True
         End If
 
     End Sub
@@ -47,17 +47,17 @@ Module ModuleHistoryConnection
     Sub ConnectedWithoutCS()
 
 
-        connect.frmDMtP.tsbtnAddDocument.Enabled = True
-        connect.frmDMtP.tsbtnCheckIn.Enabled = False
-        connect.frmDMtP.tsbtnCheckOut.Enabled = False
+        Connect.frmDMtP.tsbtnAddDocument.Enabled = True
+        Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+        Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-        connect.frmDMtP.tsbtnEditDocument.Enabled = False
-        connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
-        connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
-        connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
-        connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
-        connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
-        connect.frmDMtP.btnEditStorageLimit.Enabled = True
+        Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+        Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+        Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
+        Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
+        Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = True
+        Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = True
+        Connect.frmDMtP.btnEditStorageLimit.Enabled = True
 
         ModuleRefreshTaskPane.Main()
 
@@ -67,18 +67,18 @@ Module ModuleHistoryConnection
     ''' Storage is unreachable, so every action is off and the indicator shows Disconnect.
     ''' </summary>
     Sub disconnected()
-        connect.frmDMtP.tsbtnAddDocument.Enabled = False
-        connect.frmDMtP.tsbtnCheckIn.Enabled = False
-        connect.frmDMtP.tsbtnCheckOut.Enabled = False
+        Connect.frmDMtP.tsbtnAddDocument.Enabled = False
+        Connect.frmDMtP.tsbtnCheckIn.Enabled = False
+        Connect.frmDMtP.tsbtnCheckOut.Enabled = False
 
-        connect.frmDMtP.tsbtnEditDocument.Enabled = False
-        connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
-        connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
-        connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
-        connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
-        connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
-        connect.frmDMtP.btnEditStorageLimit.Enabled = False
-        connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Disconnect
+        Connect.frmDMtP.tsbtnEditDocument.Enabled = False
+        Connect.frmDMtP.tsbtnRemoveDocument.Enabled = False
+        Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = False
+        Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = False
+        Connect.frmDMtP.ShowDocumentHistoryFolderToolStripMenuItem.Enabled = False
+        Connect.frmDMtP.ViewCheckedOutDocumentsToolStripMenuItem.Enabled = False
+        Connect.frmDMtP.btnEditStorageLimit.Enabled = False
+        Connect.frmDMtP.tsDocumentHistoryFolderIndicator.Image = My.Resources.Resources.Disconnect
 
 
         ModuleRefreshTaskPane.Main()
