@@ -10,33 +10,33 @@ Public Class FrmSplash
   '--------------------------------------------------------------------------
   Private Sub frmSplash_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
     StartPosition = FormStartPosition.CenterParent
-    Text = f_Format(My.Resources.T_SplashCaption, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
-    lblSplashTitle.Text = f_Format(My.Resources.T_SplashTitle, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
-    lblSplashVersion.Text = f_Format(My.Resources.T_SplashVersion, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
+    Text = f_Format(My.Resources.T_SplashCaption)
+    lblSplashTitle.Text = f_Format(My.Resources.T_SplashTitle)
+    lblSplashVersion.Text = f_Format(My.Resources.T_SplashVersion)
 
     ' Only %1% gets a real value here, the help button caption cut at its first line break; the
-    ' other slots are passed their own placeholder text.
-    lblSplashBody.Text = f_Format(My.Resources.T_SplashBody, Format(f_CropShortcut(My.Resources.T_BtnHelpCaption)), "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
-    lblSplashCopyright.Text = f_Format(My.Resources.T_SplashCopy, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
-    grpLicense.Text = f_Format(My.Resources.T_SplashLicense, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
+    ' other placeholders keep their own text.
+    lblSplashBody.Text = f_Format(My.Resources.T_SplashBody, f_CropShortcut(My.Resources.T_BtnHelpCaption))
+    lblSplashCopyright.Text = f_Format(My.Resources.T_SplashCopy)
+    grpLicense.Text = f_Format(My.Resources.T_SplashLicense)
     ' The caption is cropped both before and after formatting, so a line break brought in by
     ' formatting is also removed.
-    btnEnter.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnEnterCaption), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-    p_SetToolTip(tipEnter, btnEnter, f_Format(f_CropShortcut(My.Resources.T_BtnEnterTip), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-    chkShowSplash.Text = f_Format(f_CropShortcut(My.Resources.T_ChkShowSplashCaption), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
-    p_SetToolTip(tipShowSplash, chkShowSplash, f_Format(My.Resources.T_ChkShowSplashTip, f_Format(f_CropShortcut(My.Resources.T_TabCaption), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"), "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-    btnHelp.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnHelpCaption), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-    p_SetToolTip(tipHelp, btnHelp, f_Format(My.Resources.T_BtnHelpTip, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-    btnPurchase.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnPurchaseCaption), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-    p_SetToolTip(tipPurchase, btnPurchase, f_Format(My.Resources.T_BtnPurchaseTip, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
+    btnEnter.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnEnterCaption)))
+    p_SetToolTip(tipEnter, btnEnter, f_Format(f_CropShortcut(My.Resources.T_BtnEnterTip)))
+    chkShowSplash.Text = f_Format(f_CropShortcut(My.Resources.T_ChkShowSplashCaption))
+    p_SetToolTip(tipShowSplash, chkShowSplash, f_Format(My.Resources.T_ChkShowSplashTip, f_Format(f_CropShortcut(My.Resources.T_TabCaption))))
+    btnHelp.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnHelpCaption)))
+    p_SetToolTip(tipHelp, btnHelp, f_Format(My.Resources.T_BtnHelpTip))
+    btnPurchase.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnPurchaseCaption)))
+    p_SetToolTip(tipPurchase, btnPurchase, f_Format(My.Resources.T_BtnPurchaseTip))
     If BShowAsAboutDialogue Then
       lblLanguage.Visible = True
-      btnContinue.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnOKCaption), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-      p_SetToolTip(tipContinue, btnContinue, f_Format(f_CropShortcut(My.Resources.T_BtnOKTip), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
+      btnContinue.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnOKCaption)))
+      p_SetToolTip(tipContinue, btnContinue, f_Format(f_CropShortcut(My.Resources.T_BtnOKTip)))
     Else
       lblLanguage.Visible = False
-      btnContinue.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnContinueCaption), "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
-      p_SetToolTip(tipContinue, btnContinue, f_Format(My.Resources.T_BtnContinueTip, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%"))
+      btnContinue.Text = f_CropShortcut(f_Format(f_CropShortcut(My.Resources.T_BtnContinueCaption)))
+      p_SetToolTip(tipContinue, btnContinue, f_Format(My.Resources.T_BtnContinueTip))
     End If
     btnContinue.Select()
     ' Set here, not in p_Resize, so a key entered later keeps the user's changed choice.
@@ -106,7 +106,7 @@ Public Class FrmSplash
     ' Storing the key changes the licence state. The version caption is rebuilt and p_Resize
     ' reruns to show the new status, colour and controls.
     oOptions.License.KeyText = txtLicense.Text
-    lblSplashVersion.Text = f_Format(My.Resources.T_SplashVersion, "%1%", "%2%", "%3%", "%4%", "%5%", "%6%", "%7%", "%8%", "%9%")
+    lblSplashVersion.Text = f_Format(My.Resources.T_SplashVersion)
     p_Resize()
   End Sub
 
