@@ -31,7 +31,7 @@ Module ModuleAddDocument
             fileInfo = New FileInfo(link.Address.ToString)
 
             '----Check File Usage------
-            If isFileOpen(fileInfo.FullName.ToString) = True Then
+            If isFileOpen(fileInfo.FullName) = True Then
                 Dim accessFile As New frmProcessHalted
                 accessFile.GroupBox1.Text = "Target File Open"
                 accessFile.Label1.Text = "The file you are trying to add is currently in use." & vbNewLine & vbNewLine & _
@@ -44,7 +44,7 @@ Module ModuleAddDocument
             Else
                 ' Control is keyed on the bare file name. A catalogue that names another path
                 ' belongs to a different file of the same name, which is refused.
-                If Directory.Exists(Connect.sfPath & "\Document History\" & fileInfo.Name.ToString) = True Then
+                If Directory.Exists(Connect.sfPath & "\Document History\" & fileInfo.Name) = True Then
                     Dim storedXml As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
                     If File.Exists(storedXml) Then
                         Dim stored As New Xml.XmlDocument
@@ -94,14 +94,14 @@ Module ModuleAddDocument
             End If
 
             '-----------------CREATE NEW DIRECTORY-------------
-            Directory.CreateDirectory(Connect.sfPath & "\Document History\" & fileInfo.Name.ToString)
+            Directory.CreateDirectory(Connect.sfPath & "\Document History\" & fileInfo.Name)
 
             '----------------Create new XML Object------------
-            File.Copy(Connect.resPath() & "System\DocumentXML.xml", Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml")
+            File.Copy(Connect.resPath() & "System\DocumentXML.xml", Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml")
 
             ' Same path the template was just copied to. File.Copy above throws if that XML
             ' already exists.
-            Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml"
+            Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
 
             ' Clears any Hidden or ReadOnly attribute carried over from the template, so Load and
             ' Save can write the file.
@@ -117,10 +117,10 @@ Module ModuleAddDocument
             ' NullReferenceException into the Catch.
             settings = xmlDoc.SelectSingleNode("/Document/Settings")
 
-            settings.Attributes("Name").Value = fileInfo.Name.ToString
+            settings.Attributes("Name").Value = fileInfo.Name
             settings.Attributes("Size").Value = fileInfo.Length.ToString
-            settings.Attributes("Path").Value = fileInfo.FullName.ToString
-            settings.Attributes("RevisionPath").Value = Connect.frmDMtP.txbDocumentHistoryFolder.Text.ToString
+            settings.Attributes("Path").Value = fileInfo.FullName
+            settings.Attributes("RevisionPath").Value = Connect.frmDMtP.txbDocumentHistoryFolder.Text
             settings.Attributes("LastAccess").Value = fileInfo.LastWriteTime.ToString
             settings.Attributes("Created").Value = fileInfo.CreationTime.ToString
             ' Starts at 0. Each check-in adds 1 before saving, so the first check-in records
@@ -206,7 +206,7 @@ Module ModuleAddDocument
             Dim addAddy As String = Connect.topicHyperlink.ToString
             ' The link that Main kept and checked stays; Connect.topicHyperlink is used only when
             ' the topic has none.
-            If t.HasHyperlink = False Then t.CreateHyperlink(addAddy.ToString)
+            If t.HasHyperlink = False Then t.CreateHyperlink(addAddy)
 
             Dim link As Mindjet.MindManager.Interop.Hyperlink
             link = t.Hyperlink
@@ -215,7 +215,7 @@ Module ModuleAddDocument
             Dim fileInfo As FileInfo
             fileInfo = New FileInfo(link.Address.ToString)
 
-            Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml"
+            Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
 
             ' The XML is left Hidden after every save, so it is reset to Normal before loading.
             File.SetAttributes(xmlPath, FileAttributes.Normal)
@@ -228,7 +228,7 @@ Module ModuleAddDocument
             Dim settings As Xml.XmlNode
             settings = xmlDoc.SelectSingleNode("/Document/Settings")
 
-            Dim docStatus As String = settings.Attributes("Status").Value.ToString
+            Dim docStatus As String = settings.Attributes("Status").Value
 
             ' Any Status other than "1" or "2" adds no control strip.
             If docStatus = "1" Then

@@ -32,7 +32,7 @@ Module ModuleAttachments
                 If file.Attributes = IO.FileAttributes.Hidden Then
 
                 Else
-                    currentTopic.Attachments.Add(file.FullName.ToString)
+                    currentTopic.Attachments.Add(file.FullName)
                 End If
 
             Next

@@ -19,7 +19,7 @@ Module ModuleChangeLog
             Dim fileInfo As IO.FileInfo
             fileInfo = New IO.FileInfo(linkInfo)
 
-            Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml"
+            Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
 
             File.SetAttributes(xmlPath, FileAttributes.Normal)
 
@@ -31,7 +31,7 @@ Module ModuleChangeLog
             Dim settings As Xml.XmlNode
             settings = xmlDoc.SelectSingleNode("/Document/Settings")
 
-            Dim changeLog As String = settings.Attributes("Log").Value.ToString
+            Dim changeLog As String = settings.Attributes("Log").Value
 
             Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
             Do
@@ -46,7 +46,7 @@ Module ModuleChangeLog
             File.SetAttributes(xmlPath, FileAttributes.Hidden)
 
             '-----------------------------------------------------------
-            Dim changeLogDoc As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & "-cLog.txt"
+            Dim changeLogDoc As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & "-cLog.txt"
 
             ' Delete followed by append overwrites the file. It holds only the current log, and an
             ' empty Log gives an empty file.

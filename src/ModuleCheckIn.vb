@@ -25,14 +25,14 @@ Module ModuleCheckIn
                 newStatus = "Approved"
 
                 If stat.txbComments.Text <> "" Then
-                    comments = stat.txbComments.Text.ToString
+                    comments = stat.txbComments.Text
                 End If
 
             ElseIf stat.rbDraft.Checked = True Then
 
                 newStatus = "Draft"
                 If stat.txbComments.Text <> "" Then
-                    comments = stat.txbComments.Text.ToString
+                    comments = stat.txbComments.Text
                 End If
 
             End If
@@ -56,7 +56,7 @@ Module ModuleCheckIn
             ' A document counts as checked out only if its working copy exists in "Checked Out
             ' Documents".
             If File.Exists(Connect.sfPath & "\Checked Out Documents\" & fileInfo.Name) Then
-                Dim currentV As String = Connect.sfPath & "\Checked Out Documents\" & fileInfo.Name.ToString
+                Dim currentV As String = Connect.sfPath & "\Checked Out Documents\" & fileInfo.Name
                 ' The snapshot sits beside the original as "<name>.chkOut". A True result from
                 ' CompareFiles is treated as unchanged.
                 Dim originalV As String = fileInfo.FullName & ".chkOut"
@@ -72,7 +72,7 @@ Module ModuleCheckIn
                     ' Declining exits before anything changes, so the csCheckedOut strip is kept.
                     If noChangeConfirm.ShowDialog = Windows.Forms.DialogResult.Yes Then
 
-                        Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml"
+                        Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
 
                         File.SetAttributes(xmlPath, FileAttributes.Normal)
 
@@ -100,7 +100,7 @@ Module ModuleCheckIn
                         currentVersion += 1
                         settings.Attributes("CurrentRevision").Value = currentVersion.ToString
 
-                        Dim lastLog As String = settings.Attributes("Log").Value.ToString
+                        Dim lastLog As String = settings.Attributes("Log").Value
                         ' New entry first: time, status line, comments, a blank line, then the
                         ' previous log.
                         settings.Attributes("Log").Value = DateTime.Now & vbNewLine & newStatus & " checked in by " & app.Options.UserName.ToString & vbNewLine & _
@@ -173,7 +173,7 @@ Module ModuleCheckIn
 
                 Else
                     ' Changed document: the same steps as above without the confirmation.
-                    Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name.ToString & "\" & fileInfo.Name & ".xml"
+                    Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
 
                     File.SetAttributes(xmlPath, FileAttributes.Normal)
 
@@ -198,7 +198,7 @@ Module ModuleCheckIn
                     currentVersion += 1
                     settings.Attributes("CurrentRevision").Value = currentVersion.ToString
 
-                    Dim lastLog As String = settings.Attributes("Log").Value.ToString
+                    Dim lastLog As String = settings.Attributes("Log").Value
                     ' This branch records Connect.userName, while the unchanged branch uses
                     ' app.Options.UserName.
                     settings.Attributes("Log").Value = DateTime.Now & vbNewLine & newStatus & " checked in by " & Connect.userName.ToString & vbNewLine & _

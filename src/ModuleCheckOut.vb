@@ -33,13 +33,13 @@ Module ModuleCheckOut
                 rdbtnChecked = True
                 exclusivity = "On"
                 If frmChkIn.txbComments.Text <> "" Then
-                    sComment = frmChkIn.txbComments.Text.ToString
+                    sComment = frmChkIn.txbComments.Text
                 End If
             ElseIf frmChkIn.rbDraft.Checked Then
                 rdbtnChecked = False
                 exclusivity = "Off"
                 If frmChkIn.txbComments.Text <> "" Then
-                    sComment = frmChkIn.txbComments.Text.ToString
+                    sComment = frmChkIn.txbComments.Text
                 End If
             End If
             frmChkIn.Dispose()
@@ -62,7 +62,7 @@ Module ModuleCheckOut
 
                 ' A file held open elsewhere is refused, since it is copied and then deleted
                 ' below.
-                If ModuleFileUseCheck.isFileOpen(hlkAddressPath.FullName.ToString) = True Then
+                If ModuleFileUseCheck.isFileOpen(hlkAddressPath.FullName) = True Then
                     MsgBox("This file is currently open")
                     hlk = Nothing
                     Exit Sub
@@ -72,7 +72,7 @@ Module ModuleCheckOut
 
                 ' The history folder is keyed by file name alone, so two linked files with the
                 ' same name share one folder and one catalogue.
-                If System.IO.Directory.Exists(Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString) Then
+                If System.IO.Directory.Exists(Connect.sfPath + "\Document History\" + hlkAddressPath.Name) Then
 
                     ' The copy to Checked Out Documents below does not overwrite, so a working copy
                     ' already there stops the check-out here, before the strip or catalogue change.
@@ -90,7 +90,7 @@ Module ModuleCheckOut
 
 
                     Dim xmlPath As String
-                    xmlPath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\" + hlkAddressPath.Name + ".xml"
+                    xmlPath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name + "\" + hlkAddressPath.Name + ".xml"
                     ' The catalogue is kept hidden. The attribute is cleared so it can be written,
                     ' and it is hidden again after saving.
                     System.IO.File.SetAttributes(xmlPath, IO.FileAttributes.Normal)
@@ -103,16 +103,16 @@ Module ModuleCheckOut
                     Dim root As System.Xml.XmlNode = xmlDoc.SelectSingleNode("/Document/Settings")
                     ' This is read before anything changes, because the revision copy below is
                     ' named with it.
-                    Dim Revision As String = root.Attributes("CurrentRevision").Value.ToString
+                    Dim Revision As String = root.Attributes("CurrentRevision").Value
 
                     ' Status 0 means checked out. ModuleEvents reads 1 as draft and 2 as approved.
                     root.Attributes("Status").Value = "0"
 
-                    Dim ChangeLog As String = root.Attributes("Log").Value.ToString
+                    Dim ChangeLog As String = root.Attributes("Log").Value
 
                     ' New entries go on top of the log: date, user, exclusivity, comment, a blank
                     ' line, then the older text.
-                    root.Attributes("Log").Value = Date.Now + vbNewLine + "Checked out by " + app.Options.UserName.ToString + vbNewLine + "Exclusivity = " + exclusivity.ToString + vbNewLine + sComment + vbNewLine + vbNewLine + ChangeLog.ToString
+                    root.Attributes("Log").Value = Date.Now + vbNewLine + "Checked out by " + app.Options.UserName.ToString + vbNewLine + "Exclusivity = " + exclusivity + vbNewLine + sComment + vbNewLine + vbNewLine + ChangeLog
 
                     If rdbtnChecked = True Then
                         root.Attributes("checkOutExclusive").Value = "True"
@@ -151,9 +151,9 @@ Module ModuleCheckOut
                     System.IO.File.SetAttributes(xmlPath, IO.FileAttributes.Hidden)
 
                     Dim sVersionPath As String
-                    sVersionPath = hlkAddressPath.FullName.ToString
+                    sVersionPath = hlkAddressPath.FullName
                     Dim storagefilePath As String
-                    storagefilePath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\Rev-" + Revision + "-" + hlkAddressPath.Name.ToString
+                    storagefilePath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name + "\Rev-" + Revision + "-" + hlkAddressPath.Name
 
                     ' The current file is kept as Rev-<revision>-<name>; revision 3 of report.docx
                     ' becomes Rev-3-report.docx. The next copy does not overwrite, so it throws if

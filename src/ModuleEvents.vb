@@ -172,7 +172,7 @@ Module ModuleEvents
             Dim CheckOutExclusive As Boolean = False
             Dim checkedOutBY As String
             Dim xmlPath As String
-            xmlPath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name.ToString + "\" + hlkAddressPath.Name + ".xml"
+            xmlPath = Connect.sfPath + "\Document History\" + hlkAddressPath.Name + "\" + hlkAddressPath.Name + ".xml"
             ' A topic with a strip but no catalogue gets every action disabled.
             If System.IO.File.Exists(xmlPath) Then
                 System.IO.File.SetAttributes(xmlPath, IO.FileAttributes.Normal)
@@ -195,11 +195,11 @@ Module ModuleEvents
                     hlktpc.RemoveControlStripType("csApproved")
                 End If
 
-                If root.Attributes("Status").Value.ToString = "1" Then
+                If root.Attributes("Status").Value = "1" Then
                     Connect.addCS(hlktpc, "csDraft")
-                ElseIf root.Attributes("Status").Value.ToString = "2" Then
+                ElseIf root.Attributes("Status").Value = "2" Then
                     Connect.addCS(hlktpc, "csApproved")
-                ElseIf root.Attributes("Status").Value.ToString = "0" Then
+                ElseIf root.Attributes("Status").Value = "0" Then
                     Connect.addCS(hlktpc, "csCheckedOut")
                 End If
 
@@ -211,11 +211,11 @@ Module ModuleEvents
                     CheckOutExclusive = False
                 End If
 
-                checkedOutBY = root.Attributes("checkedOutBy").Value.ToString
+                checkedOutBY = root.Attributes("checkedOutBy").Value
 
                 ' Actions are enabled only when RevisionPath matches the folder shown in the pane.
                 ' A document recorded under another folder gets everything disabled.
-                If xmlDoc.SelectSingleNode("/Document/Settings").Attributes("RevisionPath").Value.ToString = Connect.frmDMtP.txbDocumentHistoryFolder.Text.ToString Then
+                If xmlDoc.SelectSingleNode("/Document/Settings").Attributes("RevisionPath").Value = Connect.frmDMtP.txbDocumentHistoryFolder.Text Then
                     Connect.frmDMtP.tsbtnAddDocument.Enabled = False
                     Connect.frmDMtP.HyperlinkRevisionsToolStripMenuItem.Enabled = True
                     Connect.frmDMtP.AttachRevisionsToolStripMenuItem.Enabled = True

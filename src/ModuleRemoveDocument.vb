@@ -33,7 +33,7 @@ Module ModuleRemoveDocument
             System.IO.File.SetAttributes(_ofile.FullName, System.IO.FileAttributes.Normal)
 
             'check for the existance of the folder and proceed if found.
-            If System.IO.Directory.Exists(Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name.ToString) = True Then
+            If System.IO.Directory.Exists(Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name) = True Then
                 ' The history folder is named after the file name with its extension. For example,
                 ' "Plan.docx" gives sfPath\Document History\Plan.docx\Plan.docx.xml.
                 Dim _frmPTD As New frmRemoveDocument
@@ -75,7 +75,7 @@ Module ModuleRemoveDocument
                     End If
 
                     'set file path to the xml file
-                    Dim sDocPath As String = Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name.ToString & "\" & _ofile.Name & ".xml"
+                    Dim sDocPath As String = Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name & "\" & _ofile.Name & ".xml"
 
                     'remove readonly flag from xml file and load into memory
                     System.IO.File.SetAttributes(sDocPath, System.IO.FileAttributes.Normal)
@@ -85,7 +85,7 @@ Module ModuleRemoveDocument
                     xmlDoc.Load(sDocPath)
 
                     'read document log from previous xml file
-                    Dim prevLog As String = xmlDoc.SelectSingleNode("/Document/Settings").Attributes("Log").Value.ToString
+                    Dim prevLog As String = xmlDoc.SelectSingleNode("/Document/Settings").Attributes("Log").Value
 
                     'wait loop to be sure file is available, for FileWaitSeconds at most
                     Dim giveUp As DateTime = Now.AddSeconds(FileWaitSeconds)
@@ -98,7 +98,7 @@ Module ModuleRemoveDocument
                     System.IO.File.Delete(sDocPath)
 
                     'set a file path for the cLog file
-                    Dim sLog As String = Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name.ToString & "\" & _ofile.Name & "-cLog.txt"
+                    Dim sLog As String = Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name & "\" & _ofile.Name & "-cLog.txt"
 
                     'Write the previous document log to the cLog file
                     If System.IO.File.Exists(sLog) = True Then
@@ -135,7 +135,7 @@ Module ModuleRemoveDocument
                 End If
 
                 'set file path to the xml file
-                Dim sDocPath As String = Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name.ToString & "\" & _ofile.Name & ".xml"
+                Dim sDocPath As String = Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name & "\" & _ofile.Name & ".xml"
 
                 'remove readonly flag from xml file
                 System.IO.File.SetAttributes(sDocPath, System.IO.FileAttributes.Normal)
@@ -155,7 +155,7 @@ Module ModuleRemoveDocument
                     ' This deletes recursively, so any cLog left in the folder goes too. If it
                     ' fails, the error is reported, but the fields are still cleared and the map
                     ' is still saved.
-                    System.IO.Directory.Delete(Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name.ToString, True)
+                    System.IO.Directory.Delete(Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name, True)
                 Catch ex As Exception
                     dealWithError(ex)
                 End Try

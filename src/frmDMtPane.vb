@@ -47,10 +47,10 @@ Public Class frmDMtPane
             ' Cancelling the dialog leaves the registry, the text box and Connect.sfPath
             ' untouched.
             If FB.ShowDialog = Windows.Forms.DialogResult.OK Then
-                Connect.storageRegistryValue = FB.SelectedPath.ToString
+                Connect.storageRegistryValue = FB.SelectedPath
 
                 'Create OPTi-Docs™ folder if not existing
-                Dim myDocPath As String = Connect.storageRegistryValue.ToString
+                Dim myDocPath As String = Connect.storageRegistryValue
 
                 'w/ Document History and Checked Out Documents folders beneath
                 IO.Directory.CreateDirectory(myDocPath)
@@ -62,12 +62,12 @@ Public Class frmDMtPane
                 ' The text box, the registry and sfPath change only after all three folders exist;
                 ' if creation throws, all three keep the old path.
                 'substitute text field with selected text from selector
-                txbDocumentHistoryFolder.Text = Connect.storageRegistryValue.ToString
+                txbDocumentHistoryFolder.Text = Connect.storageRegistryValue
 
                 'save to registry
-                Connect.storageRegistryKey.SetValue("DefaultStorageLocation", txbDocumentHistoryFolder.Text.ToString)
+                Connect.storageRegistryKey.SetValue("DefaultStorageLocation", txbDocumentHistoryFolder.Text)
 
-                Connect.sfPath = Connect.storageRegistryValue.ToString
+                Connect.sfPath = Connect.storageRegistryValue
             End If
 
         Catch ex As Exception
@@ -86,7 +86,7 @@ Public Class frmDMtPane
                 If txbStorageLimit.Enabled = True Then
                     txbStorageLimit.Enabled = False
                     'save to registry
-                    Connect.storageRegistryKey.SetValue("StorageLimit", txbStorageLimit.Text.ToString)
+                    Connect.storageRegistryKey.SetValue("StorageLimit", txbStorageLimit.Text)
                     ' Read back from the registry so Connect.storageLimit holds exactly the stored
                     ' string.
                     Connect.storageLimit = Connect.storageRegistryKey.GetValue("StorageLimit").ToString
