@@ -314,8 +314,7 @@ Partial Friend Module Commons
     End Function
 
     Friend Function f_GetWinVersion() As String
-        Dim sVersion As String = Environment.OSVersion.VersionString
-        Return sVersion
+        Return Environment.OSVersion.VersionString
     End Function
 
     ''' <summary>

@@ -79,9 +79,7 @@ Module ModuleAttachments
                 hL.Absolute = True
                 Dim hLInfo As String = hL.Address.ToString
 
-                Dim iHL As Boolean = currentTopic.Hyperlink.IsValid
-
-                If iHL = True Then
+                If currentTopic.Hyperlink.IsValid Then
                     'Do the Work
                     currentTopic.Attachments.Add(hLInfo)
                 Else

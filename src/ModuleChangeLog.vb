@@ -14,10 +14,9 @@ Module ModuleChangeLog
             Dim link As Mindjet.MindManager.Interop.Hyperlink
             link = t.Hyperlink
             link.Absolute = True
-            Dim linkInfo As String = link.Address.ToString
 
             Dim fileInfo As IO.FileInfo
-            fileInfo = New IO.FileInfo(linkInfo)
+            fileInfo = New IO.FileInfo(link.Address.ToString)
 
             Dim xmlPath As String = Connect.sfPath & "\Document History\" & fileInfo.Name & "\" & fileInfo.Name & ".xml"
 

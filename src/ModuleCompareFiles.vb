@@ -14,8 +14,6 @@ Module ModuleCompareFiles
             Using fsOne As New System.IO.FileStream(filePathOne, System.IO.FileMode.Open, System.IO.FileAccess.Read), _
                   fsTwo As New System.IO.FileStream(filePathTwo, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                 If fsOne.Length <> fsTwo.Length Then
-                    fsOne.Close()
-                    fsTwo.Close()
                     Return False
                 Else
                     Dim isEqual As Boolean = True
@@ -27,8 +25,6 @@ Module ModuleCompareFiles
                             Exit Do
                         End If
                     Loop While ByteOne <> -1
-                    fsOne.Close()
-                    fsTwo.Close()
                     Return isEqual
                 End If
             End Using

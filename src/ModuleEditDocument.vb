@@ -20,12 +20,12 @@ Module ModuleEditDocument
                 System.Diagnostics.Process.Start(Connect.sfPath + "\Checked Out Documents\" + hlkAddressPath.Name)
             Else
                 'Does not exist
-                Dim Frmhalt9 As New frmProcessHalted
-                Frmhalt9.GroupBox1.Text = "Process Stopped"
-                Frmhalt9.Label1.Text = "The selected document does not appear to be checked out." + vbNewLine + vbNewLine + _
+                Dim frmHalt As New frmProcessHalted
+                frmHalt.GroupBox1.Text = "Process Stopped"
+                frmHalt.Label1.Text = "The selected document does not appear to be checked out." + vbNewLine + vbNewLine + _
                     "Please check that the document is under OPTi-Docs™ control and is listed in the Checked Out Documents folder."
 
-                Frmhalt9.ShowDialog()
+                frmHalt.ShowDialog()
                 Exit Sub
 
             End If

@@ -36,19 +36,19 @@ Module ModuleRemoveDocument
             If System.IO.Directory.Exists(Connect.sfPath & "\" & "Document History" & "\" & _ofile.Name) = True Then
                 ' The history folder is named after the file name with its extension. For example,
                 ' "Plan.docx" gives sfPath\Document History\Plan.docx\Plan.docx.xml.
-                Dim _frmPTD As New frmRemoveDocument
-                If _frmPTD.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    If _frmPTD.rbKeep.Checked = True Then
+                Dim _frmRemove As New frmRemoveDocument
+                If _frmRemove.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    If _frmRemove.rbKeep.Checked = True Then
                         _keepFiles = True
-                    ElseIf _frmPTD.rbRemove.Checked = True Then
+                    ElseIf _frmRemove.rbRemove.Checked = True Then
                         ' If neither option is checked, _keepFiles stays True, so keeping the log
                         ' is the default.
                         _keepFiles = False
                     End If
-                    _frmPTD.Dispose()
+                    _frmRemove.Dispose()
                 Else
                     ' Cancelling exits before any icon, file or field is changed.
-                    _frmPTD.Dispose()
+                    _frmRemove.Dispose()
                     Exit Sub
                 End If
             Else
