@@ -19,19 +19,8 @@ namespace OPTiDocs
         public frmAbout()
         {
             InitializeComponent();
-            string str;
-            string str2;
-            string str3;
-            string str4;
-            int num = Assembly.GetExecutingAssembly().GetName().Version.Major;
-            str2 = num.ToString();
-            num = Assembly.GetExecutingAssembly().GetName().Version.Minor;
-            str3 = num.ToString();
-            num = Assembly.GetExecutingAssembly().GetName().Version.Build;
-            str = num.ToString();
-            num = Assembly.GetExecutingAssembly().GetName().Version.Revision;
-            str4 = num.ToString();
-            this.Label1.Text = (str2 + "." + str3 + "." + str + "." + str4);
+            Version version = Assembly.GetExecutingAssembly().GetName().Version;
+            this.Label1.Text = version.Major + "." + version.Minor + "." + version.Build + "." + version.Revision;
         }
 
         [DebuggerNonUserCode()]
@@ -69,74 +58,60 @@ namespace OPTiDocs
             this.GroupBox2.Controls.Add(this.Label2);
             this.GroupBox2.Controls.Add(this.PictureBox2);
             this.GroupBox2.Controls.Add(this._llCheckForUpdates);
-            System.Drawing.Point point = new System.Drawing.Point(12, 12);
-            this.GroupBox2.Location = point;
+            this.GroupBox2.Location = new System.Drawing.Point(12, 12);
             this.GroupBox2.Name = "GroupBox2";
-            System.Drawing.Size size = new System.Drawing.Size(0xe0, 0xba);
-            this.GroupBox2.Size = size;
-            this.GroupBox2.TabIndex = 0x30;
+            this.GroupBox2.Size = new System.Drawing.Size(224, 186);
+            this.GroupBox2.TabIndex = 48;
             this.GroupBox2.TabStop = false;
             this.GroupBox2.Text = "About OPTi-Docs™";
 
             this.Label1.AutoSize = true;
-            point = new System.Drawing.Point(0x69, 0x67);
-            this.Label1.Location = point;
+            this.Label1.Location = new System.Drawing.Point(105, 103);
             this.Label1.Name = "Label1";
-            size = new System.Drawing.Size(0x27, 13);
-            this.Label1.Size = size;
-            this.Label1.TabIndex = 0x1a;
+            this.Label1.Size = new System.Drawing.Size(39, 13);
+            this.Label1.TabIndex = 26;
             this.Label1.Text = "Label1";
 
             this._LinkLabel1.Anchor = AnchorStyles.Top;
             this._LinkLabel1.AutoSize = true;
-            point = new System.Drawing.Point(0x2d, 0x9b);
-            this._LinkLabel1.Location = point;
+            this._LinkLabel1.Location = new System.Drawing.Point(45, 155);
             this._LinkLabel1.Name = "LinkLabel1";
-            size = new System.Drawing.Size(0x83, 13);
-            this._LinkLabel1.Size = size;
-            this._LinkLabel1.TabIndex = 0x19;
+            this._LinkLabel1.Size = new System.Drawing.Size(131, 13);
+            this._LinkLabel1.TabIndex = 25;
             this._LinkLabel1.TabStop = true;
             this._LinkLabel1.Text = "www.example-vendor.example";
 
             this.Label2.Anchor = AnchorStyles.Top;
             this.Label2.AutoSize = true;
-            point = new System.Drawing.Point(0x3f, 0x67);
-            this.Label2.Location = point;
+            this.Label2.Location = new System.Drawing.Point(63, 103);
             this.Label2.Name = "Label2";
-            size = new System.Drawing.Size(0x30, 13);
-            this.Label2.Size = size;
-            this.Label2.TabIndex = 0x17;
+            this.Label2.Size = new System.Drawing.Size(48, 13);
+            this.Label2.TabIndex = 23;
             this.Label2.Text = "Version: ";
 
             this.PictureBox2.Anchor = AnchorStyles.Top;
             this.PictureBox2.Image = Resources.OPTiDInstallerLogo;
-            point = new System.Drawing.Point(10, 0x13);
-            this.PictureBox2.Location = point;
+            this.PictureBox2.Location = new System.Drawing.Point(10, 19);
             this.PictureBox2.Name = "PictureBox2";
-            size = new System.Drawing.Size(0xcb, 0x3f);
-            this.PictureBox2.Size = size;
+            this.PictureBox2.Size = new System.Drawing.Size(203, 63);
             this.PictureBox2.SizeMode = PictureBoxSizeMode.Zoom;
-            this.PictureBox2.TabIndex = 0x16;
+            this.PictureBox2.TabIndex = 22;
             this.PictureBox2.TabStop = false;
 
             this._llCheckForUpdates.Anchor = AnchorStyles.Top;
             this._llCheckForUpdates.AutoSize = true;
-            point = new System.Drawing.Point(0x3e, 0x85);
-            this._llCheckForUpdates.Location = point;
+            this._llCheckForUpdates.Location = new System.Drawing.Point(62, 133);
             this._llCheckForUpdates.Name = "llCheckForUpdates";
-            size = new System.Drawing.Size(0x60, 13);
-            this._llCheckForUpdates.Size = size;
-            this._llCheckForUpdates.TabIndex = 0x15;
+            this._llCheckForUpdates.Size = new System.Drawing.Size(96, 13);
+            this._llCheckForUpdates.TabIndex = 21;
             this._llCheckForUpdates.TabStop = true;
             this._llCheckForUpdates.Text = "Check for Updates";
 
 
-            SizeF ef = new SizeF(6f, 13f);
-            this.AutoScaleDimensions = ef;
+            this.AutoScaleDimensions = new SizeF(6f, 13f);
             this.AutoScaleMode = AutoScaleMode.Font;
             this.BackColor = SystemColors.ControlLightLight;
-            size = new System.Drawing.Size(0xf8, 0xd3);
-            this.ClientSize = size;
+            this.ClientSize = new System.Drawing.Size(248, 211);
             this.Controls.Add(this.GroupBox2);
             this.FormBorderStyle = FormBorderStyle.FixedSingle;
             this.MaximizeBox = false;
@@ -208,12 +183,9 @@ namespace OPTiDocs
             {
                 ModuleCheckForUpdates.checkUpdates();
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception ex = exception1;
                 ModuleError.dealWithError(ref ex);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -223,12 +195,9 @@ namespace OPTiDocs
             {
                 Process.Start("http://www.example-vendor.example");
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                ProjectData.SetProjectError(exception1);
-                Exception ex = exception1;
                 ModuleError.dealWithError(ref ex);
-                ProjectData.ClearProjectError();
             }
         }
     }
