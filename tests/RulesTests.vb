@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports OPTiDocs
 
 ''' <summary>
-''' The rules the jobs rest on: the licence, the key's hash, the text helpers and the file checks.
+''' The rules the actions rest on: the licence, the key's hash, the text helpers and the file checks.
 ''' </summary>
 Public Class RulesTests
 
