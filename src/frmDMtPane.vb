@@ -1,5 +1,3 @@
-Imports OPTiDocs
-
 Namespace OPTiDocs
 ''' <summary>
 ''' Side pane handlers: open the help guide and storage folders, and change the history folder and
